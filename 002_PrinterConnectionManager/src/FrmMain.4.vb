@@ -54,7 +54,7 @@ Partial Public Class FrmMain
                 Catch ex As Exception
                     MessageBox.Show(ex.Message, "Error Encrypting Admin Group")
                 End Try
-            Case EncryptItem.SPGroup
+            Case EncryptItem.ServiceDeskGroup
                 Try
                     Dim strPassword As String = strValue
                     Dim PassPhrase As String = "PASSPHRASE_PLACEHOLDER"

@@ -47,7 +47,7 @@ Public Class frmPrinterDetails
                     Case strDefaultPrinter
                         strImageKey = strDisabledDefaultPrinter
                     Case strDisablePrinter
-                        strImageKey = strDisabledPrinter
+                        strImageKey = strDisablePrinter
                     Case strDisabledDefaultPrinter
                         strImageKey = strDisabledDefaultPrinter
                 End Select
