@@ -10,7 +10,7 @@ Public Class Form1
     ''' already hold the settings path by then.
     ''' </summary>
     Private GroupProperty As String = XML.Read_XML_Value(strXMLFile, "Settings/Admin", "GroupProperty", "info")
-    Public GroupDelimiter As String = XML.Read_XML_Value(strXMLFile, "Settings/Admin", "GroupProperty", "vbCRLF")
+    Public GroupDelimiter As String = XML.Read_XML_Value(strXMLFile, "Settings/Admin", "GroupDelimiter", "vbCRLF")
 
 
     ''' <summary>

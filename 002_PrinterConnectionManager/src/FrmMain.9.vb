@@ -284,9 +284,7 @@ Partial Public Class FrmMain
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "Password", WriteEncrypt(GlobalVar.EncryptItem.Password, e.ChangedItem.Value.ToString))
 
                 Case "Hide Tool bar"
-                    ' The key is written as HideToobar; anything reading this setting must use the
-                    ' same spelling.
-                    XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client/Toolbar", "HideToobar", CStr(e.ChangedItem.Value.ToString))
+                    XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client/Toolbar", "HideToolbar", CStr(e.ChangedItem.Value.ToString))
 
                     ' Boolean values arrive from the grid as "True" or "False" text. Any other
                     ' text counts as not hidden.

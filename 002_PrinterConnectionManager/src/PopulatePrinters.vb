@@ -306,7 +306,7 @@ Module PopulatePrinters
                 'doesnt exist so add it
                 strReturn = strReturn & strHeading & strNewvalue & GlobalVar.Delimiter
             End If
-            strDomain.Properties("Info").Value = strReturn
+            strDomain.Properties(GlobalVar.GroupProperty).Value = strReturn
             strDomain.CommitChanges()
             strDomain.Dispose()
 
@@ -1530,15 +1530,15 @@ Module PopulatePrinters
 
         Dim strReturn As String
 
-        Dim pPassPhrase As String = "<PASS_PHRASE>"        ' can be any string
+        Dim pPassPhrase As String = "PASSPHRASE_PLACEHOLDER"        ' can be any string
 
-        Dim pSaltValue As String = "<SALT_VALUE>"        ' can be any string
+        Dim pSaltValue As String = "SALT_PLACEHOLDER"        ' can be any string
 
         Dim pHashAlgorithm As String = "SHA1"
 
         Dim pPasswordIterations As Integer = 2                  ' can be any number
 
-        Dim pInitVector As String = "<INIT_VECTOR_16>" ' must be 16 bytes
+        Dim pInitVector As String = "INIT_VECTOR_16CH" ' must be 16 bytes
 
         ' The key size is in bits.
         Dim pKeySize As Integer = 256                ' can be 192 or 128

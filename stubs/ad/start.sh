@@ -17,10 +17,10 @@ if [ ! -f "$dir/private/sam.ldb" ]; then
   samba-tool domain provision --targetdir="$dir" --realm=$realm --domain=CORP --host-name=DC1 \
     --server-role=dc --dns-backend=NONE --adminpass='Adm1nPass!word' \
     --option="interfaces=lo" --option="bind interfaces only=yes" \
-    --option="ldap server require strong auth = no" --option="server services = ldap, cldap, kdc" \
-    > "$dir/provision.log"
+    --option="server services = ldap, cldap, kdc" > "$dir/provision.log" 2>&1
+  sed -i '/^\[global\]/a\\tldap server require strong auth = no' "$conf"
 fi
-if ! ldapsearch_ok=$(timeout 3 bash -c "</dev/tcp/127.0.0.1/389" 2>/dev/null && echo yes); then
+if ! timeout 3 bash -c "</dev/tcp/127.0.0.1/389" 2>/dev/null; then
   samba -s "$conf"
   for i in $(seq 60); do timeout 1 bash -c "</dev/tcp/127.0.0.1/389" 2>/dev/null && break; sleep 1; done
 fi
