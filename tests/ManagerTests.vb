@@ -1,0 +1,104 @@
+Imports System.ComponentModel
+
+Public Class ManagerTests
+
+    ''' <summary>A changed row of the settings grid, as the grid hands it to PropertyValueChanged.</summary>
+    Private Class ChangedRow
+        Inherits GridItem
+        Private ReadOnly rowLabel As String
+        Private ReadOnly rowValue As Object
+        Public Sub New(ByVal label As String, ByVal value As Object)
+            rowLabel = label
+            rowValue = value
+        End Sub
+        Public Overrides ReadOnly Property Label As String
+            Get
+                Return rowLabel
+            End Get
+        End Property
+        Public Overrides ReadOnly Property Value As Object
+            Get
+                Return rowValue
+            End Get
+        End Property
+        Public Overrides ReadOnly Property GridItems As GridItemCollection
+            Get
+                Return Nothing
+            End Get
+        End Property
+        Public Overrides ReadOnly Property GridItemType As GridItemType
+            Get
+                Return GridItemType.Property
+            End Get
+        End Property
+        Public Overrides ReadOnly Property Parent As GridItem
+            Get
+                Return Nothing
+            End Get
+        End Property
+        Public Overrides ReadOnly Property PropertyDescriptor As PropertyDescriptor
+            Get
+                Return Nothing
+            End Get
+        End Property
+        Public Overrides Function [Select]() As Boolean
+            Return False
+        End Function
+    End Class
+
+    Private Shared Sub ChangeInGrid(ByVal form As Form, ByVal label As String, ByVal value As Object)
+        Invoke(form, "PropertyGrid1_PropertyValueChanged", form, New PropertyValueChangedEventArgs(New ChangedRow(label, value), Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub FontSizeChoiceIsSaved()
+        UseSettings(False)
+        Using form As Form = NewForm(Manager, "FrmMain")
+            Dim combo As ToolStripComboBox = DirectCast(Member(form, "ToolStripComboBox1"), ToolStripComboBox)
+            combo.SelectedItem = "10"
+        End Using
+        Assert.Equal("10", Setting("Settings/Client/FontSize"))
+    End Sub
+
+    <Fact>
+    Public Sub HiddenToolbarIsSavedUnderTheKeyTheNextStartReads()
+        UseSettings(False)
+        Using form As Form = NewForm(Manager, "FrmMain")
+            ChangeInGrid(form, "Hide Tool bar", True)
+            Assert.False(DirectCast(Member(form, "ToolStrip1"), ToolStrip).Visible)
+        End Using
+        Assert.Equal("True", Setting("Settings/Client/Toolbar/HideToolbar"))
+        Assert.True(CBool(Member(Activator.CreateInstance(Module_("clsProperties", Manager)), "Toolbar")))
+    End Sub
+
+    <Fact>
+    Public Sub SavedPasswordAndGroupsDecryptAtTheNextStart()
+        UseSettings(False)
+        Dim populate As Type = Module_("PopulatePrinters", Manager)
+        Using form As Form = NewForm(Manager, "FrmMain")
+            For Each item As Object In [Enum].GetValues(Module_("EncryptItem", Manager))
+                Dim saved As String = CStr(Invoke(form, "WriteEncrypt", item, "S3cret!"))
+                Assert.NotEqual("S3cret!", saved)
+                Assert.Equal("S3cret!", Invoke(populate, "ReadEncypt", saved))
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ApplyChangesStartsPrintermanagerFromTheSameFolder()
+        UseSettings(False, "Settings/Client/SetLocationPrompt", "False")
+        Dim log As String = Path.Combine(Path.GetTempPath(), "pcm-eventlog-" & Guid.NewGuid().ToString("N"))
+        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & log)
+        Environment.SetEnvironmentVariable("MONO_PATH", Folder)
+        Using form As Form = NewForm(Manager, "FrmMain")
+            Invoke(form, "btnApplySettings_Click", form, EventArgs.Empty)
+        End Using
+        Dim started As Boolean = False
+        For i As Integer = 1 To 60
+            started = Directory.Exists(log) AndAlso Directory.GetFiles(log, "*", SearchOption.AllDirectories).Any(Function(f) File.ReadAllText(f).Contains("Printer Connections will not be modified."))
+            If started Then Exit For
+            Threading.Thread.Sleep(500)
+        Next
+        Assert.True(started)
+    End Sub
+End Class
