@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports System.ComponentModel
 
 Public Class ManagerTests
@@ -100,5 +101,29 @@ Public Class ManagerTests
             Threading.Thread.Sleep(500)
         Next
         Assert.True(started)
+    End Sub
+End Class
+
+Public Class DirectoryWriteTests
+
+    <Fact>
+    Public Sub PrinterSettingsAreWrittenBackToTheConfiguredAttribute()
+        UseDirectory()
+        Dim globals As Type = Module_("GlobalVar", Manager)
+        Dim path As String = "LDAP://CN=PRN-PAR-1,OU=Paris,OU=Printers,DC=corp,DC=example"
+        Using group As New System.DirectoryServices.DirectoryEntry(path, "CORP\pcmclient", "Cl1entPass!word")
+            group.Properties("adminDescription").Value = "Description:Paris 1" & vbCrLf & "Disabled:False" & vbCrLf
+            group.CommitChanges()
+        End Using
+        globals.GetField("GroupProperty", BindingFlags.Static Or BindingFlags.Public).SetValue(Nothing, "adminDescription")
+        Try
+            Assert.True(CBool(Invoke(Module_("PopulatePrinters", Manager), "WriteValue", path, "Disabled", "True")))
+        Finally
+            globals.GetField("GroupProperty", BindingFlags.Static Or BindingFlags.Public).SetValue(Nothing, "info")
+        End Try
+        Using group As New System.DirectoryServices.DirectoryEntry(path)
+            Assert.Contains("Disabled:True", CStr(group.Properties("adminDescription").Value))
+            Assert.Contains("Disabled:False", CStr(group.Properties("info").Value))
+        End Using
     End Sub
 End Class
