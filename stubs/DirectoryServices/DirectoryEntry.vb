@@ -84,7 +84,7 @@ Namespace System.DirectoryServices
         End Sub
 
         Friend Sub New(ByVal parent As DirectoryEntry, ByVal childDn As String, ByVal schemaClass As String)
-            Me.New(parent.prefix & childDn, parent.Username, parent.Password)
+            Me.New(parent.PathOf(childDn), parent.Username, parent.Password)
             newClass = schemaClass
         End Sub
 
