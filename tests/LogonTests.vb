@@ -1,5 +1,13 @@
 Public Class LogonTests
 
+    Private Shared Function Try_(ByVal read As Func(Of String)) As String
+        Try
+            Return read()
+        Catch
+            Return ""
+        End Try
+    End Function
+
     <Fact>
     Public Sub SettingsFileUpdatesItselfWhenTheVersionDiffers()
         Dim update As String = Path.Combine(Path.GetTempPath(), "pcm-update-" & Guid.NewGuid().ToString("N") & ".xml")
@@ -30,5 +38,43 @@ Public Class LogonTests
             Assert.DoesNotContain(listed, Function(t) t.Contains("LON-F1"))
             Assert.Contains("No Valid License...    No Printers were changed.", listed)
         End Using
+    End Sub
+    <Fact>
+    Public Sub RunOnAComputerWithoutLocationStartsPrinterConnectionManager()
+        UseSettings(False)
+        Environment.SetEnvironmentVariable("MONO_PATH", Folder)
+        RunProgram("Printermanager.exe", 60)
+        'Mono names a program's process "mono", so it is found by its command line
+        Dim started As String() = {}
+        For i As Integer = 1 To 60
+            started = Directory.GetDirectories("/proc").Where(Function(d) IsNumeric(Path.GetFileName(d)) AndAlso
+                          Try_(Function() File.ReadAllText(Path.Combine(d, "cmdline"))).Contains("Printer Connection Manager.exe")).ToArray()
+            If started.Length > 0 Then Exit For
+            Threading.Thread.Sleep(500)
+        Next
+        Assert.NotEmpty(started)
+        For Each p As String In started
+            Process.GetProcessById(CInt(Path.GetFileName(p))).Kill()
+        Next
+    End Sub
+    <Fact>
+    Public Sub LogonRunFindsTheDefaultAmongTheSpoolersQueuesAndResolvesTheKeepGroupBehindTheLicence()
+        Dim store As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "printer-connections.txt")
+        File.Delete(store)
+        Call New System.Printing.LocalPrintServer().ConnectToPrintQueue("\\printsrv2\PAR-1")
+        Dim before As String = File.ReadAllText(store)
+        UseSettings(True, "Settings/Client/SetLocationPrompt", "False", "Settings/Client/DoNotRemovePrinters", "PCM-KeepPrinters")
+        Using form As Form = NewForm(Logon, "Form1")
+            Invoke(form, "Form1_Load", form, EventArgs.Empty)
+            Invoke(form, "Form1_Shown", form, EventArgs.Empty)
+            Dim listed As String() = DirectCast(Member(form, "ListView1"), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
+            Assert.Contains("Connected \\printsrv2\PAR-1 - Set To Default   ", listed)
+            Assert.Contains("No Valid License...    No Printers were changed.", listed)
+        End Using
+        Assert.Equal(before, File.ReadAllText(store))
+        File.Delete(store)
+        Dim modules As Type = Module_("Modules", Logon)
+        Assert.True(CBool(Invoke(modules, "IsInGroup", "PCM-KeepPrinters")))
+        Assert.False(CBool(Invoke(modules, "IsInGroup", "PRN-PAR-1")))
     End Sub
 End Class

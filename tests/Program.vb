@@ -46,6 +46,9 @@ Module Program
         Dim t As Type = If(TypeOf target Is Type, DirectCast(target, Type), target.GetType())
         Dim p As PropertyInfo = t.GetProperty(name, Flags)
         If p IsNot Nothing Then Return p.GetValue(If(TypeOf target Is Type, Nothing, target))
+        While t.GetField(name, Flags) Is Nothing
+            t = t.BaseType
+        End While
         Return t.GetField(name, Flags).GetValue(If(TypeOf target Is Type, Nothing, target))
     End Function
 
@@ -54,8 +57,111 @@ Module Program
         Return t.GetMethod(name, Flags).Invoke(If(TypeOf target Is Type, Nothing, target), args)
     End Function
 
+    ''' <summary>A new default instance of the form (My.Forms), the one the program's modules reach.</summary>
     Public Function NewForm(ByVal program As Assembly, ByVal name As String) As Form
-        Return DirectCast(Activator.CreateInstance(program.GetTypes().First(Function(t) t.Name = name)), Form)
+        Dim forms As Object = Member(Module_("MyProject", program), "Forms")
+        forms.GetType().GetProperty(name).SetValue(forms, Nothing)
+        Return DirectCast(Member(forms, name), Form)
+    End Function
+
+    ''' <summary>Runs work as a user clicks through it: each modal dialog it opens takes the next answer
+    ''' (OK when none is left). Returns the message boxes shown, as "caption: text".</summary>
+    Public Function Answering(ByVal work As Action, ParamArray answers As Func(Of Form, DialogResult)()) As List(Of String)
+        Dim shown As New List(Of String)
+        Dim seen As New HashSet(Of Form)
+        Dim pending As New Queue(Of Func(Of Form, DialogResult))(answers)
+        Using timer As New Timer With {.Interval = 50}
+            AddHandler timer.Tick, Sub()
+                                       For Each dialog As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal AndAlso seen.Add(f)).ToArray()
+                                           Dim text As Object = dialog.GetType().GetField("msgbox_text", Flags)?.GetValue(dialog)
+                                           If text IsNot Nothing Then shown.Add(dialog.Text & ": " & CStr(text))
+                                           dialog.DialogResult = If(pending.Count > 0, pending.Dequeue()(dialog), DialogResult.OK)
+                                       Next
+                                   End Sub
+            timer.Start()
+            work()
+        End Using
+        Return shown
+    End Function
+
+    ''' <summary>Starts the manager's main form against the directory stand-in, as its start does.</summary>
+    Public Function StartManager(ParamArray settings As String()) As Form
+        UseDirectory(settings)
+        Dim form As Form = NewForm(Manager, "FrmMain")
+        Answering(Sub() form.Show())
+        Return form
+    End Function
+
+    Public Function Items(ByVal form As Form, ByVal list As String) As String()
+        Return DirectCast(Member(form, list), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.Text & " [" & i.ImageKey & "]").ToArray()
+    End Function
+
+    Public Function Click(ByVal form As Form, ByVal handler As String, ParamArray answers As Func(Of Form, DialogResult)()) As List(Of String)
+        Return Answering(Sub() Invoke(form, handler, form, EventArgs.Empty), answers)
+    End Function
+
+    Public ReadOnly UserDn As String = "CN=" & Environment.UserName & ",CN=Users,DC=corp,DC=example"
+    Public ReadOnly ComputerDn As String = "CN=" & Environment.MachineName & ",CN=Computers,DC=corp,DC=example"
+
+    ''' <summary>A directory object bound with the client account of the stand-in's Settings.xml.</summary>
+    Public Function Entry(ByVal dn As String) As DirectoryServices.DirectoryEntry
+        Return New DirectoryServices.DirectoryEntry("LDAP://" & dn, "CORP\pcmclient", "Cl1entPass!word")
+    End Function
+
+    Public Function Value(ByVal dn As String, ByVal attribute As String) As String
+        Using found As DirectoryServices.DirectoryEntry = Entry(dn)
+            Return CStr(found.Properties(attribute).Value)
+        End Using
+    End Function
+
+    Public Function GuidOf(ByVal dn As String) As String
+        Using found As DirectoryServices.DirectoryEntry = Entry(dn)
+            Return found.Guid.ToString()
+        End Using
+    End Function
+
+    ''' <summary>Runs work, then puts back the printers and location of this user and computer and the
+    ''' printer groups' settings as they were.</summary>
+    Public Sub KeepingDirectory(ByVal work As Action)
+        Dim kept As New List(Of Tuple(Of String, String, String))
+        For Each attribute As String In {"comment", "location"}
+            kept.Add(Tuple.Create(UserDn, attribute, Value(UserDn, attribute)))
+            kept.Add(Tuple.Create(ComputerDn, attribute, Value(ComputerDn, attribute)))
+        Next
+        Using root As DirectoryServices.DirectoryEntry = Entry("OU=Printers,DC=corp,DC=example")
+            For Each group As DirectoryServices.SearchResult In New DirectoryServices.DirectorySearcher(root, "(objectClass=group)").FindAll()
+                Dim dn As String = CStr(group.Properties("distinguishedname")(0))
+                kept.Add(Tuple.Create(dn, "info", Value(dn, "info")))
+            Next
+        End Using
+        Try
+            work()
+        Finally
+            For Each saved As Tuple(Of String, String, String) In kept
+                Using found As DirectoryServices.DirectoryEntry = Entry(saved.Item1)
+                    If saved.Item3 Is Nothing Then found.Properties(saved.Item2).Clear() Else found.Properties(saved.Item2).Value = saved.Item3
+                    found.CommitChanges()
+                End Using
+            Next
+        End Try
+    End Sub
+
+    Public Function Tree(ByVal form As Form) As TreeView
+        Return DirectCast(Member(form, "TreeView1"), TreeView)
+    End Function
+
+    Public Function Node(ByVal form As Form, ByVal ParamArray names As String()) As TreeNode
+        Dim found As TreeNode = Tree(form).Nodes(0)
+        For Each name As String In names
+            found.Expand()
+            found = found.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = name)
+        Next
+        found.Expand()
+        Return found
+    End Function
+
+    Public Function Status(ByVal form As Form, Optional ByVal label As String = "StatusLabel") As ToolStripStatusLabel
+        Return DirectCast(Member(form, label), ToolStripStatusLabel)
     End Function
 
     ''' <summary>Runs a program as a user does, from the working directory "/", and waits for it.</summary>

@@ -16,7 +16,16 @@ Namespace System.DirectoryServices
 
         Friend Function Connect(ByVal server As String, ByVal username As String, ByVal password As String) As LdapConnection
             Dim conn As New LdapConnection()
-            conn.Connect(server, 389)
+            'Mono answers this machine's own name (the logon domain of a user without one) with its
+            'network addresses instead of the hosts file's; the domain's DC is on loopback
+            If String.Equals(server, Environment.MachineName, StringComparison.OrdinalIgnoreCase) Then server = "localhost"
+            Try
+                conn.Connect(server, 389)
+            Catch
+                'The connection's finalizer fails on a connection that never opened
+                GC.SuppressFinalize(conn)
+                Throw
+            End Try
             If Not String.IsNullOrEmpty(username) Then conn.Bind(3, username, password)
             Return conn
         End Function

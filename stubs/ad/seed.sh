@@ -1,6 +1,7 @@
 #!/bin/bash
 # Seed data of the directory stand-in (see start.sh): printer locations and groups under
-# OU=Printers, the user who runs the programs, this computer and the client account.
+# OU=Printers, the user who runs the programs, this computer (and a group holding it) and the
+# client account.
 set -e
 dir=$1 conf=$2 base=$3
 H="-H $dir/private/sam.ldb"
@@ -13,7 +14,7 @@ changetype: modify
 replace: dSHeuristics
 dSHeuristics: 0000002
 LDIF
-samba-tool dsacl set $H --objectdn=$base --sddl='(A;CI;RPLCLORC;;;AN)' >/dev/null
+for dn in $base CN=Schema,$cfg; do samba-tool dsacl set $H --objectdn=$dn --sddl='(A;CI;RPLCLORC;;;AN)' >/dev/null; done
 
 info() { printf 'Description:%s\r\nPrintServer:%s\r\nShare:%s\r\nAutoConnect:%s\r\nDefaultPrinter:%s\r\nDisabled:%s\r\n' "$@" | base64 -w0; }
 ou() { printf 'dn: %s\nobjectClass: organizationalUnit\n\n' "$1"; }
@@ -32,6 +33,8 @@ samba-tool user create "$user" 'Us3rPass!word' -s "$conf" >/dev/null
 samba-tool user create pcmclient 'Cl1entPass!word' -s "$conf" >/dev/null
 samba-tool group addmembers "Domain Admins" pcmclient -s "$conf" >/dev/null
 samba-tool computer create "$host" -s "$conf" >/dev/null
+samba-tool group add PCM-KeepPrinters -s "$conf" >/dev/null
+samba-tool group addmembers PCM-KeepPrinters "$host\$" -s "$conf" >/dev/null
 
 guid() { ldbsearch $H -b "$1" -s base objectGUID | sed -n 's/^objectGUID: //p'; }
 upper() { echo "$1" | tr a-f A-F; }
