@@ -11,7 +11,11 @@ export MONO_IOMAP=all
 cd /
 out=$(mktemp)
 set +e
-mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe "$here/tests/bin/Debug/net48/Tests.dll" -noshadow -parallel none | tee "$out"
+# The runner sits beside both programs, as the manager does: what the manager finds from its own
+# start-up folder (Printermanager.exe for the F1 box) is there
+bin=$here/tests/bin/Debug/net48
+cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/* "$bin/"
+mono "$bin/xunit.console.exe" "$bin/Tests.dll" -noshadow -parallel none | tee "$out"
 status=${PIPESTATUS[0]}
 awk '/Total:/ { gsub(",", ""); print $3 - $5 - $7 - $9 " passed, " $5 + $7 " failed" }' "$out"
 exit $status

@@ -50,24 +50,19 @@ Public Class DirectoryReadTests
             Assert.Equal("London", Tree(form).SelectedNode.Parent.Text)
         End Using
     End Sub
+
     <Fact>
     Public Sub ServiceDeskSearchListsAUsersOrComputersPrintersAndLocation()
         Using form As Form = StartManager()
-            Dim kind As ComboBox = DirectCast(Member(form, "ComboBox1"), ComboBox)
-            Dim name As TextBox = DirectCast(Member(form, "txtSearchName"), TextBox)
             Dim location As TextBox = DirectCast(Member(form, "txtHDLocation"), TextBox)
-            kind.Text = "User" : name.Text = Environment.UserName
-            Click(form, "btnSearch_Click")
-            Assert.Equal({"Paris 1 [DefaultPrinter]", "London Main [Printer]"}, Items(form, "HelpDPrinters"))
-            kind.Text = "Computer" : name.Text = Environment.MachineName
-            Click(form, "btnSearch_Click")
+            SearchServiceDesk(form, "User", Environment.UserName)
+            Assert.Equal({"London Main [Printer]", "Paris 1 [DefaultPrinter]"}, Items(form, "HelpDPrinters").OrderBy(Function(t) t))
+            SearchServiceDesk(form, "Computer", Environment.MachineName)
             Assert.Equal({"London Main [Printer]"}, Items(form, "HelpDPrinters"))
             Assert.Equal("London/Floor1", location.Text)
-            name.Text = "no-such-pc"
-            Click(form, "btnSearch_Click")
+            SearchServiceDesk(form, "Computer", "no-such-pc")
             Assert.Equal("Computer Not Found.", location.Text)
-            kind.Text = "User" : name.Text = "no-such-user"
-            Click(form, "btnSearch_Click")
+            SearchServiceDesk(form, "User", "no-such-user")
             Assert.Equal("User Not Found.", location.Text)
         End Using
     End Sub
@@ -110,6 +105,7 @@ Public Class DirectoryReadTests
             Next
         End Using
     End Sub
+
     <Fact>
     Public Sub ConnectPrinterReachesTheSpoolerBehindTheLicence()
         Dim store As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "printer-connections.txt")

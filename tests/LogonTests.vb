@@ -8,6 +8,16 @@ Public Class LogonTests
         End Try
     End Function
 
+    ''' <summary>The logon run against the directory stand-in, in-process; returns its progress list.</summary>
+    Private Shared Function LogonRun(ParamArray settings As String()) As String()
+        UseSettings(True, {"Settings/Client/SetLocationPrompt", "False"}.Concat(settings).ToArray())
+        Using form As Form = NewForm(Logon, "Form1")
+            Invoke(form, "Form1_Load", form, EventArgs.Empty)
+            Invoke(form, "Form1_Shown", form, EventArgs.Empty)
+            Return DirectCast(Member(form, "ListView1"), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
+        End Using
+    End Function
+
     <Fact>
     Public Sub SettingsFileUpdatesItselfWhenTheVersionDiffers()
         Dim update As String = Path.Combine(Path.GetTempPath(), "pcm-update-" & Guid.NewGuid().ToString("N") & ".xml")
@@ -28,16 +38,11 @@ Public Class LogonTests
 
     <Fact>
     Public Sub LogonRunListsComputerAndUserPrintersBehindTheLicence()
-        UseSettings(True, "Settings/Client/SetLocationPrompt", "False")
-        Using form As Form = NewForm(Logon, "Form1")
-            Invoke(form, "Form1_Load", form, EventArgs.Empty)
-            Invoke(form, "Form1_Shown", form, EventArgs.Empty)
-            Dim listed As String() = DirectCast(Member(form, "ListView1"), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
-            Assert.Contains("Connected \\printsrv1\LON-MAIN", listed)
-            Assert.Contains("Connected \\printsrv2\PAR-1", listed)
-            Assert.DoesNotContain(listed, Function(t) t.Contains("LON-F1"))
-            Assert.Contains("No Valid License...    No Printers were changed.", listed)
-        End Using
+        Dim listed As String() = LogonRun()
+        Assert.Contains("Connected \\printsrv1\LON-MAIN", listed)
+        Assert.Contains("Connected \\printsrv2\PAR-1", listed)
+        Assert.DoesNotContain(listed, Function(t) t.Contains("LON-F1"))
+        Assert.Contains("No Valid License...    No Printers were changed.", listed)
     End Sub
     <Fact>
     Public Sub RunOnAComputerWithoutLocationStartsPrinterConnectionManager()
@@ -63,14 +68,9 @@ Public Class LogonTests
         File.Delete(store)
         Call New System.Printing.LocalPrintServer().ConnectToPrintQueue("\\printsrv2\PAR-1")
         Dim before As String = File.ReadAllText(store)
-        UseSettings(True, "Settings/Client/SetLocationPrompt", "False", "Settings/Client/DoNotRemovePrinters", "PCM-KeepPrinters")
-        Using form As Form = NewForm(Logon, "Form1")
-            Invoke(form, "Form1_Load", form, EventArgs.Empty)
-            Invoke(form, "Form1_Shown", form, EventArgs.Empty)
-            Dim listed As String() = DirectCast(Member(form, "ListView1"), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
-            Assert.Contains("Connected \\printsrv2\PAR-1 - Set To Default   ", listed)
-            Assert.Contains("No Valid License...    No Printers were changed.", listed)
-        End Using
+        Dim listed As String() = LogonRun("Settings/Client/DoNotRemovePrinters", "PCM-KeepPrinters")
+        Assert.Contains("Connected \\printsrv2\PAR-1 - Set To Default   ", listed)
+        Assert.Contains("No Valid License...    No Printers were changed.", listed)
         Assert.Equal(before, File.ReadAllText(store))
         File.Delete(store)
         Dim modules As Type = Module_("Modules", Logon)

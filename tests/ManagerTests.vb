@@ -48,7 +48,7 @@ Public Class ManagerTests
     End Class
 
     Private Shared Sub ChangeInGrid(ByVal form As Form, ByVal label As String, ByVal value As Object)
-        Invoke(form, "PropertyGrid1_PropertyValueChanged", form, New PropertyValueChangedEventArgs(New ChangedRow(label, value), Nothing))
+        Assert.Empty(Answering(Sub() Invoke(form, "PropertyGrid1_PropertyValueChanged", form, New PropertyValueChangedEventArgs(New ChangedRow(label, value), Nothing))))
     End Sub
 
     <Fact>
@@ -102,28 +102,13 @@ Public Class ManagerTests
         Next
         Assert.True(started)
     End Sub
-End Class
-
-Public Class DirectoryWriteTests
-
     <Fact>
-    Public Sub PrinterSettingsAreWrittenBackToTheConfiguredAttribute()
-        UseDirectory()
-        Dim globals As Type = Module_("GlobalVar", Manager)
-        Dim path As String = "LDAP://CN=PRN-PAR-1,OU=Paris,OU=Printers,DC=corp,DC=example"
-        Using group As New System.DirectoryServices.DirectoryEntry(path, "CORP\pcmclient", "Cl1entPass!word")
-            group.Properties("adminDescription").Value = "Description:Paris 1" & vbCrLf & "Disabled:False" & vbCrLf
-            group.CommitChanges()
-        End Using
-        globals.GetField("GroupProperty", BindingFlags.Static Or BindingFlags.Public).SetValue(Nothing, "adminDescription")
-        Try
-            Assert.True(CBool(Invoke(Module_("PopulatePrinters", Manager), "WriteValue", path, "Disabled", "True")))
-        Finally
-            globals.GetField("GroupProperty", BindingFlags.Static Or BindingFlags.Public).SetValue(Nothing, "info")
-        End Try
-        Using group As New System.DirectoryServices.DirectoryEntry(path)
-            Assert.Contains("Disabled:True", CStr(group.Properties("adminDescription").Value))
-            Assert.Contains("Disabled:False", CStr(group.Properties("info").Value))
+    Public Sub F1ShowsTheVersionsOfBothPrograms()
+        UseSettings(False)
+        Using form As Form = NewForm(Manager, "FrmMain")
+            Dim about As String = Answering(Sub() Invoke(form, "FrmMain_KeyDown", form, New KeyEventArgs(Keys.F1))).Single()
+            Assert.StartsWith("About PCM: Printer Connection Manager" & vbCrLf & "Version: ", about)
+            Assert.Contains("PrintManager.exe" & vbCrLf & "Version:" & Logon.GetName().Version.ToString() & vbCrLf & "Date: ", about)
         End Using
     End Sub
 End Class

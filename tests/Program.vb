@@ -21,6 +21,9 @@ Module Program
         Next
         doc.Save(SettingsFile)
         Module_("GlobalVar", Manager).GetField("xmlString", Flags).SetValue(Nothing, Nothing)
+        'Each start of the manager puts "\\" before the file name, once per process
+        Dim file As FieldInfo = Module_("GlobalVar", Manager).GetField("strXMLFile", Flags)
+        file.SetValue(Nothing, CStr(file.GetValue(Nothing)).TrimStart("\"c))
         Module_("Modules", Logon).GetField("xmlString", Flags).SetValue(Nothing, Nothing)
     End Sub
 
@@ -163,6 +166,14 @@ Module Program
     Public Function Status(ByVal form As Form, Optional ByVal label As String = "StatusLabel") As ToolStripStatusLabel
         Return DirectCast(Member(form, label), ToolStripStatusLabel)
     End Function
+
+    ''' <summary>Searches a user or a computer on the service desk tab.</summary>
+    Public Sub SearchServiceDesk(ByVal form As Form, ByVal kind As String, ByVal name As String)
+        DirectCast(Member(form, "TabControl1"), TabControl).SelectedTab = DirectCast(Member(form, "TabPage2"), TabPage)
+        DirectCast(Member(form, "ComboBox1"), ComboBox).Text = kind
+        DirectCast(Member(form, "txtSearchName"), TextBox).Text = name
+        Click(form, "btnSearch_Click")
+    End Sub
 
     ''' <summary>Runs a program as a user does, from the working directory "/", and waits for it.</summary>
     Public Sub RunProgram(ByVal exe As String, ByVal seconds As Integer, ParamArray args As String())

@@ -50,7 +50,7 @@ Partial Public Class FrmMain
                             ' Any row whose image tag is not "User" is sent as a computer, with
                             ' True as the third argument.
                             If strMagicValue.cells(1).value.tag = "User" Then
-                                blnDone = PopulatePrinters.RemoveAttrib(strGuidString, strMagicValue.cells(3).value, False)
+                                blnDone = PopulatePrinters.RemoveAttrib(strGuidString, strMagicValue.cells(2).value, False)
                             Else
                                 blnDone = PopulatePrinters.RemoveAttrib(strGuidString, strMagicValue.cells(3).value, True)
                             End If

@@ -14,19 +14,22 @@ Namespace System.DirectoryServices
     Friend Module Ldap
         Private ReadOnly BinaryAttributes As String() = {"objectguid", "objectsid", "ntsecuritydescriptor", "usercertificate", "thumbnailphoto"}
 
+        'One connection per server and account, kept open for the process: closing a connection
+        'while its reader thread waits (or finalizing one) raises an exception that ends the process
+        Private ReadOnly Pool As New Dictionary(Of String, LdapConnection)
+
         Friend Function Connect(ByVal server As String, ByVal username As String, ByVal password As String) As LdapConnection
-            Dim conn As New LdapConnection()
             'Mono answers this machine's own name (the logon domain of a user without one) with its
             'network addresses instead of the hosts file's; the domain's DC is on loopback
             If String.Equals(server, Environment.MachineName, StringComparison.OrdinalIgnoreCase) Then server = "localhost"
-            Try
-                conn.Connect(server, 389)
-            Catch
-                'The connection's finalizer fails on a connection that never opened
-                GC.SuppressFinalize(conn)
-                Throw
-            End Try
+            Dim key As String = server & "|" & username & "|" & password
+            Dim conn As LdapConnection = Nothing
+            If Pool.TryGetValue(key, conn) AndAlso conn.Connected Then Return conn
+            conn = New LdapConnection()
+            GC.SuppressFinalize(conn)
+            conn.Connect(server, 389)
             If Not String.IsNullOrEmpty(username) Then conn.Bind(3, username, password)
+            Pool(key) = conn
             Return conn
         End Function
 
@@ -165,11 +168,11 @@ Namespace System.DirectoryServices
         End Sub
 
         Public Sub CommitChanges()
-            If props Is Nothing Then Return
+            If props Is Nothing AndAlso newClass Is Nothing Then Return
             If newClass IsNot Nothing Then
                 Dim attrs As New LdapAttributeSet()
                 attrs.Add(New LdapAttribute("objectClass", newClass))
-                For Each p As PropertyValueCollection In props.Values.Where(Function(v) v.Count > 0)
+                For Each p As PropertyValueCollection In Properties.Values.Where(Function(v) v.Count > 0)
                     attrs.Add(ToAttribute(p.PropertyName, p))
                 Next
                 Connection().Add(New LdapEntry(DistinguishedName, attrs))
@@ -182,7 +185,6 @@ Namespace System.DirectoryServices
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
-            If conn IsNot Nothing AndAlso conn.Connected Then conn.Disconnect()
             conn = Nothing
         End Sub
     End Class
