@@ -248,7 +248,7 @@ Public Class DirectoryWriteTests
         UseDirectory()
         Dim globals As Type = Module_("GlobalVar", Manager)
         Dim path As String = "LDAP://CN=PRN-PAR-1,OU=Paris,OU=Printers,DC=corp,DC=example"
-        Using group As New System.DirectoryServices.DirectoryEntry(path, "CORP\pcmclient", "Cl1entPass!word")
+        Using group As DirectoryServices.DirectoryEntry = Entry(path.Substring("LDAP://".Length))
             group.Properties("adminDescription").Value = "Description:Paris 1" & vbCrLf & "Disabled:False" & vbCrLf
             group.CommitChanges()
         End Using
