@@ -52,13 +52,12 @@ Public Class ManagerTests
     End Sub
 
     <Fact>
-    Public Sub FontSizeChoiceIsSaved()
-        UseSettings(False)
-        Using form As Form = NewForm(Manager, "FrmMain")
-            Dim combo As ToolStripComboBox = DirectCast(Member(form, "ToolStripComboBox1"), ToolStripComboBox)
-            combo.SelectedItem = "10"
+    Public Sub FontSizeChoiceIsSavedBesideTheOtherSettings()
+        Using form As Form = StartManager()
+            DirectCast(Member(form, "ToolStripComboBox1"), ToolStripComboBox).SelectedItem = "10"
         End Using
         Assert.Equal("10", Setting("Settings/Client/FontSize"))
+        Assert.Equal("LDAP://OU=Printers,DC=corp,DC=example", Setting("Settings/Admin/RootNode"))
     End Sub
 
     <Fact>

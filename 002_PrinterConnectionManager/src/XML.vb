@@ -27,7 +27,12 @@ Module XML
     ''' </summary>
     Public Sub Write_XML_Value(ByVal FileName As String, ByVal NodePath As String, ByVal Key As String, ByVal Value As String)
         Dim doc As New System.Xml.XmlDocument
-        If IO.File.Exists(FileName) Then doc.Load(FileName)
+        'Read as Read_XML_Value reads it: Load would take the name as a URI, which under Mono turns a
+        '"\\server\share" name into another file. A missing file is created below.
+        Try
+            doc.LoadXml(IO.File.ReadAllText(FileName))
+        Catch ex As IO.IOException
+        End Try
         Dim node As System.Xml.XmlNode = doc
         For Each name As String In (NodePath & "/" & Key).Split("/"c)
             Dim child As System.Xml.XmlNode = node.SelectSingleNode(name)
