@@ -225,22 +225,40 @@ Public Class DirectoryWriteTests
 
     <Fact>
     Public Sub AdminTasksRemoveThePrinterOrLocationFromTheCheckedRows()
-        KeepingDirectory(Sub()
-                             Using form As Form = StartManager()
-                                 Dim grid As DataGridView = DirectCast(Member(form, "DataGridView1"), DataGridView)
-                                 For Each search As String() In {New String() {"Users", "London", "London Main"}, New String() {"Computers", "London", "Floor1"}}
-                                     DirectCast(Member(form, "ComboBox3"), ComboBox).Text = search(0)
-                                     Tree(form).SelectedNode = Node(form, search(1), search(2))
+        'A second computer holding London Main, of which only the row is checked
+        Const Other As String = "CN=PCB,CN=Computers,DC=corp,DC=example"
+        Using computers As DirectoryServices.DirectoryEntry = Entry("CN=Computers,DC=corp,DC=example"), added As DirectoryServices.DirectoryEntry = computers.Children.Add("CN=PCB", "computer")
+            added.Properties("sAMAccountName").Value = "PCB$"
+            added.Properties("comment").Value = LondonMain
+            added.CommitChanges()
+        End Using
+        Try
+            KeepingDirectory(Sub()
+                                 Using form As Form = StartManager()
+                                     Dim grid As DataGridView = DirectCast(Member(form, "DataGridView1"), DataGridView)
+                                     For Each search As String() In {New String() {"Users", "London", "London Main"}, New String() {"Computers", "London", "Floor1"}}
+                                         DirectCast(Member(form, "ComboBox3"), ComboBox).Text = search(0)
+                                         Tree(form).SelectedNode = Node(form, search(1), search(2))
+                                         Click(form, "Button1_Click")
+                                         Click(form, "btnSelectAll_Click")
+                                         Click(form, If(search(0) = "Users", "btnRemovePrinter_Click", "btnRemoveSite_Click"), Answer(DialogResult.OK))
+                                         Assert.Equal(Drawing.Color.Green, grid.Rows(0).Cells(2).Style.ForeColor)
+                                     Next
+                                     Tree(form).SelectedNode = Node(form, "London", "London Main")
                                      Click(form, "Button1_Click")
-                                     Click(form, "btnSelectAll_Click")
-                                     Click(form, If(search(0) = "Users", "btnRemovePrinter_Click", "btnRemoveSite_Click"), Answer(DialogResult.OK))
-                                     Assert.Equal(Drawing.Color.Green, grid.Rows(0).Cells(2).Style.ForeColor)
-                                 Next
-                             End Using
-                             Assert.Equal(Paris1.ToUpper(), Value(UserDn, "comment"))
-                             Assert.Null(Value(ComputerDn, "location"))
-                             Assert.Equal(LondonMain, Value(ComputerDn, "comment"))
-                         End Sub)
+                                     grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(2).Value) = "PCB").Cells(0).Value = True
+                                     Click(form, "btnRemovePrinter_Click", Answer(DialogResult.OK))
+                                 End Using
+                                 Assert.Equal(Paris1.ToUpper(), Value(UserDn, "comment"))
+                                 Assert.Null(Value(ComputerDn, "location"))
+                                 Assert.Equal(LondonMain, Value(ComputerDn, "comment"))
+                                 Assert.Null(Value(Other, "comment"))
+                             End Sub)
+        Finally
+            Using computers As DirectoryServices.DirectoryEntry = Entry("CN=Computers,DC=corp,DC=example")
+                computers.Children.Remove(Entry(Other))
+            End Using
+        End Try
     End Sub
 
     <Fact>

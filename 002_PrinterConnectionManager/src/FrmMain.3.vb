@@ -758,7 +758,7 @@ Partial Public Class FrmMain
 
             For Each item In lbCompPrinters.CheckedItems
                 ' remove item from the computer (3rd argument is true for correct attribute)
-                strVal = RemoveAttrib(item.SubItems(1).Text, System.Environment.UserName, True)
+                strVal = RemoveAttrib(item.SubItems(1).Text, System.Environment.MachineName, True)
 
                 If strVal = True Then
                     lbCompPrinters.Items.Remove(item)

@@ -127,11 +127,11 @@ Module PopulatePrinters
                         'connect to this domain
                         DirEntry2 = New DirectoryEntry("LDAP://" & compDomain, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
                         'get just the computer name
-                        Curritem = FrmMain.txtSearchName.Text
+                        Curritem = SAMAccountName
                     Else
                         'connect to this domain
                         DirEntry2 = New DirectoryEntry("LDAP://" & compDomain)
-                        Curritem = Environment.MachineName
+                        Curritem = SAMAccountName
                     End If
                     'get the properties from the computer account
 

@@ -52,7 +52,7 @@ Partial Public Class FrmMain
                             If strMagicValue.cells(1).value.tag = "User" Then
                                 blnDone = PopulatePrinters.RemoveAttrib(strGuidString, strMagicValue.cells(2).value, False)
                             Else
-                                blnDone = PopulatePrinters.RemoveAttrib(strGuidString, strMagicValue.cells(3).value, True)
+                                blnDone = PopulatePrinters.RemoveAttrib(strGuidString, strMagicValue.cells(2).value, True)
                             End If
                             ' A False result colours that row red and the loop goes on, but an
                             ' exception ends the loop for every remaining row.
