@@ -61,14 +61,18 @@ Public Class ManagerTests
     End Sub
 
     <Fact>
-    Public Sub HiddenToolbarIsSavedUnderTheKeyTheNextStartReads()
+    Public Sub GridChangesAreSavedUnderTheKeysTheNextStartReads()
         UseSettings(False)
         Using form As Form = NewForm(Manager, "FrmMain")
             ChangeInGrid(form, "Hide Tool bar", True)
             Assert.False(DirectCast(Member(form, "ToolStrip1"), ToolStrip).Visible)
+            ChangeInGrid(form, "Prompt users to set location", False)
         End Using
         Assert.Equal("True", Setting("Settings/Client/Toolbar/HideToolbar"))
-        Assert.True(CBool(Member(Activator.CreateInstance(Module_("clsProperties", Manager)), "Toolbar")))
+        Assert.Equal("False", Setting("Settings/Client/SetLocationPrompt"))
+        Dim nextStart As Object = Activator.CreateInstance(Module_("clsProperties", Manager))
+        Assert.True(CBool(Member(nextStart, "Toolbar")))
+        Assert.False(CBool(Member(nextStart, "promptlogon")))
     End Sub
 
     <Fact>

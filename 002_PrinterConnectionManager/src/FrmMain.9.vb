@@ -351,6 +351,9 @@ Partial Public Class FrmMain
                 Case "AD Attribute - User"
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "UserAttribute", e.ChangedItem.Value.ToString)
 
+                Case "Prompt users to set location"
+                    XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "SetLocationPrompt", e.ChangedItem.Value.ToString)
+
                 Case "Set Location"
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "SetLocation", e.ChangedItem.Value.ToString)
 

@@ -171,12 +171,12 @@ Public Class clsProperties
     End Property
 
     ''' <summary>
-    ''' The domains are one semicolon-separated string as typed. Nothing here splits, trims or
+    ''' The domains are one comma-separated string as typed. Nothing here splits, trims or
     ''' checks the names.
     ''' </summary>
     <System.ComponentModel.Category("1 - Configuration"),
     System.ComponentModel.DisplayName("Multi Domain - Domain names"),
-    System.ComponentModel.Description("Multi Domain - Used if user accounts are in more than one domain" & vbCrLf & "Format: DomainA.com;DomainB.com;DomainC.com")> _
+    System.ComponentModel.Description("Multi Domain - Used if user accounts are in more than one domain" & vbCrLf & "Format: DomainA.com,DomainB.com,DomainC.com")> _
     Public Property MultiDomain() As String
         Get
             Return _MultiDomain
