@@ -29,26 +29,43 @@ Public Class DirectoryReadTests
 
     <Fact>
     Public Sub ToolbarSearchSelectsTheMatchOrOffersAllAndHomeGoesToThisComputersLocation()
-        Using form As Form = StartManager()
-            DirectCast(Member(form, "SearchText"), ToolStripTextBox).Text = "PAR-1"
-            Click(form, "btnsearchp_Click")
-            Assert.Equal("Paris 1", Tree(form).SelectedNode.Text)
-            DirectCast(Member(form, "SearchText"), ToolStripTextBox).Text = "LON-F1"
-            Dim offered As String() = Nothing
-            Click(form, "btnsearchp_Click", Function(dialog)
-                                                Dim list As ListBox = DirectCast(Member(dialog, "ListBox1"), ListBox)
-                                                offered = list.Items.Cast(Of Object).Select(Function(i) CStr(i)).ToArray()
-                                                list.SelectedIndex = Array.FindIndex(offered, Function(i) i.StartsWith("LON-F1-B"))
-                                                Invoke(dialog, "OK_Button_Click", dialog, EventArgs.Empty)
-                                                Return DialogResult.OK
-                                            End Function)
-            Assert.Equal(3, offered.Length)
-            Assert.Equal("London Floor 1 B", Tree(form).SelectedNode.Text)
-            Tree(form).SelectedNode = Tree(form).Nodes(0)
-            Click(form, "btnHome_Click")
-            Assert.Equal("Floor1", Tree(form).SelectedNode.Text)
-            Assert.Equal("London", Tree(form).SelectedNode.Parent.Text)
+        'A printer directly under the root location
+        Using root As DirectoryServices.DirectoryEntry = Entry("OU=Printers,DC=corp,DC=example"), lobby As DirectoryServices.DirectoryEntry = root.Children.Add("CN=PRN-LOBBY", "group")
+            lobby.Properties("sAMAccountName").Value = "PRN-LOBBY"
+            lobby.Properties("info").Value = "Description:Lobby Colour" & vbCrLf & "PrintServer:printsrv1" & vbCrLf & "Share:LOBBY" & vbCrLf
+            lobby.CommitChanges()
         End Using
+        Try
+            Using form As Form = StartManager()
+                DirectCast(Member(form, "SearchText"), ToolStripTextBox).Text = "PAR-1"
+                Click(form, "btnsearchp_Click")
+                Assert.Equal("Paris 1", Tree(form).SelectedNode.Text)
+                DirectCast(Member(form, "SearchText"), ToolStripTextBox).Text = "LON-F1"
+                Dim offered As String() = Nothing
+                Click(form, "btnsearchp_Click", Function(dialog)
+                                                    Dim list As ListBox = DirectCast(Member(dialog, "ListBox1"), ListBox)
+                                                    offered = list.Items.Cast(Of Object).Select(Function(i) CStr(i)).ToArray()
+                                                    list.SelectedIndex = Array.FindIndex(offered, Function(i) i.StartsWith("LON-F1-B"))
+                                                    Invoke(dialog, "OK_Button_Click", dialog, EventArgs.Empty)
+                                                    Return DialogResult.OK
+                                                End Function)
+                Assert.Equal(3, offered.Length)
+                Assert.Equal("London Floor 1 B", Tree(form).SelectedNode.Text)
+                DirectCast(Member(form, "SearchText"), ToolStripTextBox).Text = "Lobby"
+                Assert.Empty(Click(form, "btnsearchp_Click"))
+                'Home with the tree scrolled down to a location below the root
+                Tree(form).SelectedNode = Tree(form).Nodes(0)
+                Tree(form).TopNode = Node(form, "Paris")
+                Assert.Equal("Paris", Tree(form).TopNode.Text)
+                Click(form, "btnHome_Click")
+                Assert.Equal("Floor1", Tree(form).SelectedNode.Text)
+                Assert.Equal("London", Tree(form).SelectedNode.Parent.Text)
+            End Using
+        Finally
+            Using root As DirectoryServices.DirectoryEntry = Entry("OU=Printers,DC=corp,DC=example")
+                root.Children.Remove(Entry("CN=PRN-LOBBY,OU=Printers,DC=corp,DC=example"))
+            End Using
+        End Try
     End Sub
 
     <Fact>

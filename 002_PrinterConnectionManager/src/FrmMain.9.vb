@@ -127,30 +127,30 @@ Partial Public Class FrmMain
                 Dim x As Integer = 0
                 Dim i As Integer = 0
 
-                Dim OUName As String = TreeView1.TopNode.Name.Substring(7)
+                Dim OUName As String = TreeView1.Nodes(0).Name.Substring(7)
 
                 If adsPath <> "" Then
                     TreeView1.CollapseAll()
-                    TreeView1.TopNode().Expand()
+                    TreeView1.Nodes(0).Expand()
 
                     pos = adsPath.IndexOf("OU=")
                     nextnode = adsPath.Substring(pos)
-                    pos = InStr(nextnode, TreeView1.TopNode.Name.Substring(7), CompareMethod.Text)
-                    nextnode = nextnode.Substring(0, pos - 2)
-
-                    Dim arrOUnames() As String = Split(nextnode, ",")
-                    ' Split yields the deepest OU first, so the array is reversed to walk from the
-                    ' root downwards.
-                    Array.Reverse(arrOUnames)
 
                     Dim node As TreeNode
 
                     ' When the printer's OU is the root itself, there is no level to walk.
-                    If TreeView1.TopNode.Name.Substring(7) = nextnode Then
+                    If TreeView1.Nodes(0).Name.Substring(7) = nextnode Then
                         Exit Sub
                     Else
+                        pos = InStr(nextnode, TreeView1.Nodes(0).Name.Substring(7), CompareMethod.Text)
+                        nextnode = nextnode.Substring(0, pos - 2)
 
-                        node = TreeView1.TopNode
+                        Dim arrOUnames() As String = Split(nextnode, ",")
+                        ' Split yields the deepest OU first, so the array is reversed to walk from the
+                        ' root downwards.
+                        Array.Reverse(arrOUnames)
+
+                        node = TreeView1.Nodes(0)
                         For i = 0 To UBound(arrOUnames)
                             For Each SingleNode As TreeNode In node.Nodes
                                 ' Each child is matched case-insensitively against the DN built so
@@ -331,7 +331,7 @@ Partial Public Class FrmMain
 
                 Case "Treeview Root Node Display Name"
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "RootNodeName", CStr(e.ChangedItem.Value.ToString))
-                    tn = TreeView1.TopNode
+                    tn = TreeView1.Nodes(0)
                     ' Only the display text changes. The node Name keeps the ADsPath that search
                     ' navigation relies on.
                     tn.Text = e.ChangedItem.Value.ToString

@@ -887,7 +887,7 @@ Module PopulatePrinters
     End Sub
     ''' <summary>
     ''' Builds a "Parent/Child" path from the OU part of LocADSPath that lies below the OU named in
-    ''' the tree's top node.
+    ''' the tree's root node.
     ''' </summary>
     Public Function GetLocationFullPath(ByVal LocADSPath As String) As String
 
@@ -901,9 +901,9 @@ Module PopulatePrinters
 
             If LocADSPath <> Nothing Then
 
-                ' The top node's Name must hold an ADS path containing "OU=" before its first
+                ' The root node's Name must hold an ADS path containing "OU=" before its first
                 ' comma.
-                Dim FirstNodeText As String = FrmMain.TreeView1.TopNode.Name
+                Dim FirstNodeText As String = FrmMain.TreeView1.Nodes(0).Name
                 Dim startstring As Integer = FirstNodeText.IndexOf("OU=")
                 Dim LocationCommon As String = FirstNodeText.Substring(startstring, FirstNodeText.IndexOf(",") - startstring)
 

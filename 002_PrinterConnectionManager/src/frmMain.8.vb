@@ -301,7 +301,7 @@ Partial Public Class FrmMain
 
         ' Ensure we have a Location set and Valid....
         Try
-            strCurrentLocationPath = TreeView1.TopNode.Name.Substring(7)
+            strCurrentLocationPath = TreeView1.Nodes(0).Name.Substring(7)
             If strLocation = "Not Set" Then
                 Me.StatusLabel.Text = "Location not set for this computer"
                 Exit Sub
@@ -315,26 +315,26 @@ Partial Public Class FrmMain
             If Not strLocationADSPath = "" Then
                 Me.Cursor = Cursors.WaitCursor
                 Me.TreeView1.CollapseAll()
-                Me.TreeView1.TopNode.Expand()
+                Me.TreeView1.Nodes(0).Expand()
 
                 ' Strip off the server node...
                 intLocationfound = strLocationADSPath.IndexOf("OU=")
                 strCurrentLocNode = strLocationADSPath.Substring(intLocationfound)
                 ' InStr is 1-based. For "OU=Floor1,OU=London,DC=corp,DC=local" it returns 21, and
                 ' 21 - 2 = 19 keeps "OU=Floor1,OU=London" without the trailing comma.
-                intLocationfound = InStr(strCurrentLocNode, Me.TreeView1.TopNode.Name.Substring(7), CompareMethod.Text)
+                intLocationfound = InStr(strCurrentLocNode, Me.TreeView1.Nodes(0).Name.Substring(7), CompareMethod.Text)
                 strCurrentLocNode = strCurrentLocNode.Substring(0, intLocationfound - 2)
                 Dim LocationPath() As String = Split(strCurrentLocNode, ",")
                 ' The path is reversed so the walk starts at the OU nearest the domain:
                 ' "OU=London", then "OU=Floor1".
                 Array.Reverse(LocationPath)
-                ' Do not search for current Domain Name (taken care of above). Already found in top node.
-                If Me.TreeView1.TopNode.Name.Substring(7) = strCurrentLocNode Then
+                ' Do not search for current Domain Name (taken care of above). Already found in root node.
+                If Me.TreeView1.Nodes(0).Name.Substring(7) = strCurrentLocNode Then
                     Me.Cursor = Cursors.Default
                     Exit Sub
                 End If
                 'Once we have the OU path. Build the Tree...
-                objParentNode = Me.TreeView1.TopNode
+                objParentNode = Me.TreeView1.Nodes(0)
                 For intLocationCount = 0 To UBound(LocationPath)
                     For Each objVarNode In objParentNode.Nodes
                         ' Each child is compared case-insensitively with the OU prefixed to the
