@@ -167,6 +167,17 @@ Public Class DirectoryWriteTests
     <Fact>
     Public Sub DisablingTogglesAndALocationsDefaultPrinterIsItsOnlyOne()
         KeepingDirectory(Sub()
+                             'Settings separated by a one-character GroupDelimiter
+                             Dim paris As String = "CN=PRN-PAR-1,OU=Paris," & Printers
+                             Using group As DirectoryServices.DirectoryEntry = Entry(paris)
+                                 group.Properties("info").Value = String.Join(vbTab, "Description:Paris 1", "PrintServer:printsrv2", "Share:PAR-1", "Disabled:False", "")
+                                 group.CommitChanges()
+                             End Using
+                             Using form As Form = StartManager("Settings/Admin/GroupDelimiter", "vbTAB")
+                                 Tree(form).SelectedNode = Node(form, "Paris", "Paris 1")
+                                 Click(form, "DisablePrinter_Click")
+                             End Using
+                             Assert.Contains(vbTab & "Disabled:True" & vbTab, Value(paris, "info"))
                              Using form As Form = StartManager()
                                  Dim b As TreeNode = Node(form, "London", "Floor1", "London Floor 1 B")
                                  Tree(form).SelectedNode = b

@@ -287,7 +287,7 @@ Module PopulatePrinters
                 'if we match the heading then replace the value
                 If arrValues2.Contains(strHeading) Then
                     Start = InStr(1, arrValues2, ":", CompareMethod.Text)
-                    part = arrValues2.Substring(1, Start - 1) & strNewvalue
+                    part = arrValues2.Substring(0, Start) & strNewvalue
                     part = part.Trim & GlobalVar.Delimiter
                     strReturn = strReturn & part
                     WriteValue = True
