@@ -45,6 +45,14 @@ Public Class LogonTests
         Assert.Contains("No Valid License...    No Printers were changed.", listed)
     End Sub
     <Fact>
+    Public Sub HiddenRunStartsOnceAndEndsByItself()
+        UseSettings(True, "Settings/Client/SetLocationPrompt", "False")
+        Dim log As String = Path.Combine(Path.GetTempPath(), "pcm-eventlog-" & Guid.NewGuid().ToString("N"))
+        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & log)
+        Assert.True(RunProgram("Printermanager.exe", 30, "/HIDE"))
+        Assert.Single(Directory.GetFiles(log, "*", SearchOption.AllDirectories), Function(f) File.ReadAllText(f).Contains("Printer Connection Manager Starting..."))
+    End Sub
+    <Fact>
     Public Sub RunOnAComputerWithoutLocationStartsPrinterConnectionManager()
         UseSettings(False)
         Environment.SetEnvironmentVariable("MONO_PATH", Folder)

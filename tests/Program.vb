@@ -175,11 +175,13 @@ Module Program
         Click(form, "btnSearch_Click")
     End Sub
 
-    ''' <summary>Runs a program as a user does, from the working directory "/", and waits for it.</summary>
-    Public Sub RunProgram(ByVal exe As String, ByVal seconds As Integer, ParamArray args As String())
+    ''' <summary>Runs a program as a user does, from the working directory "/", and waits for it; False
+    ''' when it had to be ended.</summary>
+    Public Function RunProgram(ByVal exe As String, ByVal seconds As Integer, ParamArray args As String()) As Boolean
         Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Folder, exe) & """ " & String.Join(" ", args)) With {.WorkingDirectory = "/", .UseShellExecute = False}
         Using p As Process = Process.Start(info)
-            If Not p.WaitForExit(seconds * 1000) Then p.Kill()
+            RunProgram = p.WaitForExit(seconds * 1000)
+            If Not RunProgram Then p.Kill()
         End Using
-    End Sub
+    End Function
 End Module

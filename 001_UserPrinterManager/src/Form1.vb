@@ -12,9 +12,23 @@ Public Class Form1
     Private GroupProperty As String = XML.Read_XML_Value(strXMLFile, "Settings/Admin", "GroupProperty", "info")
     Public GroupDelimiter As String = XML.Read_XML_Value(strXMLFile, "Settings/Admin", "GroupDelimiter", "vbCRLF")
 
+    ''' <summary>
+    ''' Reads the /HIDE switch before the window exists, so the form starts minimised and off the
+    ''' taskbar.
+    ''' </summary>
+    Public Sub New()
+        InitializeComponent()
+        For Each arg As String In My.Application.CommandLineArgs
+            If UCase(arg) = "/HIDE" Then
+                hideForm = True
+                WindowState = System.Windows.Forms.FormWindowState.Minimized
+                ShowInTaskbar = False
+            End If
+        Next
+    End Sub
 
     ''' <summary>
-    ''' Sizes the list, reads the delimiter and the /HIDE switch, and checks the licence before
+    ''' Sizes the list, reads the delimiter and checks the licence before
     ''' Shown does any printer work.
     ''' </summary>
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -30,14 +44,6 @@ Public Class Form1
             ' other value is used as the delimiter exactly as written.
             If UCase(GroupDelimiter) = "VBCRLF" Then GroupDelimiter = vbCrLf
             If UCase(GroupDelimiter) = "VBTAB" Then GroupDelimiter = vbTab
-
-            For Each arg As String In My.Application.CommandLineArgs
-                If UCase(arg) = "/HIDE" Then
-                    hideForm = True
-                    WindowState = System.Windows.Forms.FormWindowState.Minimized
-                    ShowInTaskbar = False
-                End If
-            Next
 
             WriteToEventLog("Printer Connection Manager Starting...", EventLogEntryType.Information)
             Dim strKey As String = XML.Read_XML_Value(strXMLFile, "Settings/Admin/License", "Key", "")
@@ -94,7 +100,7 @@ Public Class Form1
     ''' </summary>
     Private Sub Form1_Shown(sender As Object, e As EventArgs) Handles Me.Shown
 
-        ' With /HIDE the form was already minimised and kept off the taskbar in Load. Hiding it
+        ' With /HIDE the form was already minimised and kept off the taskbar in New. Hiding it
         ' here, after it is shown, keeps it out of sight.
         If hideForm = True Then Me.Visible = False
 
