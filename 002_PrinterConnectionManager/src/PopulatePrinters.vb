@@ -26,7 +26,6 @@ Module PopulatePrinters
 
         Dim strValues As String
         Dim strDomain As String = ""
-        Dim Curritem As String = ""
         Dim strADSPath As String = ""
         Dim SamComputer As String = ""
         If Not ComputerAtt Then
@@ -126,16 +125,13 @@ Module PopulatePrinters
                     If FrmMain.TabControl1.SelectedTab Is FrmMain.TabPage2 Then
                         'connect to this domain
                         DirEntry2 = New DirectoryEntry("LDAP://" & compDomain, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
-                        'get just the computer name
-                        Curritem = SAMAccountName
                     Else
                         'connect to this domain
                         DirEntry2 = New DirectoryEntry("LDAP://" & compDomain)
-                        Curritem = SAMAccountName
                     End If
                     'get the properties from the computer account
 
-                    Dim strFilter As String = "(SAMAccountName=" & EscapeLdapFilterValue(Curritem) & "$)"
+                    Dim strFilter As String = "(SAMAccountName=" & EscapeLdapFilterValue(SAMAccountName) & "$)"
                     Dim objUserSearcher As New DirectorySearcher(DirEntry2, strFilter)
                     'we only need the one attribute
 
