@@ -30,12 +30,7 @@ Public Class DirectoryReadTests
     <Fact>
     Public Sub ToolbarSearchSelectsTheMatchOrOffersAllAndHomeGoesToThisComputersLocation()
         'A printer directly under the root location
-        Using root As DirectoryServices.DirectoryEntry = Entry("OU=Printers,DC=corp,DC=example"), lobby As DirectoryServices.DirectoryEntry = root.Children.Add("CN=PRN-LOBBY", "group")
-            lobby.Properties("sAMAccountName").Value = "PRN-LOBBY"
-            lobby.Properties("info").Value = "Description:Lobby Colour" & vbCrLf & "PrintServer:printsrv1" & vbCrLf & "Share:LOBBY" & vbCrLf
-            lobby.CommitChanges()
-        End Using
-        Try
+        WithChild("OU=Printers,DC=corp,DC=example", "CN=PRN-LOBBY", "group", {"sAMAccountName", "PRN-LOBBY", "info", "Description:Lobby Colour" & vbCrLf & "PrintServer:printsrv1" & vbCrLf & "Share:LOBBY" & vbCrLf}, Sub()
             Using form As Form = StartManager()
                 DirectCast(Member(form, "SearchText"), ToolStripTextBox).Text = "PAR-1"
                 Click(form, "btnsearchp_Click")
@@ -61,11 +56,7 @@ Public Class DirectoryReadTests
                 Assert.Equal("Floor1", Tree(form).SelectedNode.Text)
                 Assert.Equal("London", Tree(form).SelectedNode.Parent.Text)
             End Using
-        Finally
-            Using root As DirectoryServices.DirectoryEntry = Entry("OU=Printers,DC=corp,DC=example")
-                root.Children.Remove(Entry("CN=PRN-LOBBY,OU=Printers,DC=corp,DC=example"))
-            End Using
-        End Try
+        End Sub)
     End Sub
 
     <Fact>

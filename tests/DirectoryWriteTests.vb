@@ -238,12 +238,7 @@ Public Class DirectoryWriteTests
     Public Sub AdminTasksRemoveThePrinterOrLocationFromTheCheckedRows()
         'A second computer holding London Main, of which only the row is checked
         Const Other As String = "CN=PCB,CN=Computers,DC=corp,DC=example"
-        Using computers As DirectoryServices.DirectoryEntry = Entry("CN=Computers,DC=corp,DC=example"), added As DirectoryServices.DirectoryEntry = computers.Children.Add("CN=PCB", "computer")
-            added.Properties("sAMAccountName").Value = "PCB$"
-            added.Properties("comment").Value = LondonMain
-            added.CommitChanges()
-        End Using
-        Try
+        WithChild("CN=Computers,DC=corp,DC=example", "CN=PCB", "computer", {"sAMAccountName", "PCB$", "comment", LondonMain}, Sub()
             KeepingDirectory(Sub()
                                  Using form As Form = StartManager()
                                      Dim grid As DataGridView = DirectCast(Member(form, "DataGridView1"), DataGridView)
@@ -265,11 +260,7 @@ Public Class DirectoryWriteTests
                                  Assert.Equal(LondonMain, Value(ComputerDn, "comment"))
                                  Assert.Null(Value(Other, "comment"))
                              End Sub)
-        Finally
-            Using computers As DirectoryServices.DirectoryEntry = Entry("CN=Computers,DC=corp,DC=example")
-                computers.Children.Remove(Entry(Other))
-            End Using
-        End Try
+        End Sub)
     End Sub
 
     <Fact>

@@ -47,10 +47,9 @@ Public Class LogonTests
     <Fact>
     Public Sub HiddenRunStartsOnceAndEndsByItself()
         UseSettings(True, "Settings/Client/SetLocationPrompt", "False")
-        Dim log As String = Path.Combine(Path.GetTempPath(), "pcm-eventlog-" & Guid.NewGuid().ToString("N"))
-        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & log)
+        Dim log As String = NewEventLog()
         Assert.True(RunProgram("Printermanager.exe", 30, "/HIDE"))
-        Assert.Single(Directory.GetFiles(log, "*", SearchOption.AllDirectories), Function(f) File.ReadAllText(f).Contains("Printer Connection Manager Starting..."))
+        Assert.Single(Logged(log, "Printer Connection Manager Starting..."))
     End Sub
     <Fact>
     Public Sub RunOnAComputerWithoutLocationStartsPrinterConnectionManager()

@@ -91,15 +91,14 @@ Public Class ManagerTests
     <Fact>
     Public Sub ApplyChangesStartsPrintermanagerFromTheSameFolder()
         UseSettings(False, "Settings/Client/SetLocationPrompt", "False")
-        Dim log As String = Path.Combine(Path.GetTempPath(), "pcm-eventlog-" & Guid.NewGuid().ToString("N"))
-        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & log)
+        Dim log As String = NewEventLog()
         Environment.SetEnvironmentVariable("MONO_PATH", Folder)
         Using form As Form = NewForm(Manager, "FrmMain")
             Invoke(form, "btnApplySettings_Click", form, EventArgs.Empty)
         End Using
         Dim started As Boolean = False
         For i As Integer = 1 To 60
-            started = Directory.Exists(log) AndAlso Directory.GetFiles(log, "*", SearchOption.AllDirectories).Any(Function(f) File.ReadAllText(f).Contains("Printer Connections will not be modified."))
+            started = Logged(log, "Printer Connections will not be modified.").Any()
             If started Then Exit For
             Threading.Thread.Sleep(500)
         Next

@@ -149,6 +149,24 @@ Module Program
         End Try
     End Sub
 
+    ''' <summary>Runs work with a directory object added under parent, its properties given as name and
+    ''' value pairs, and deletes the object after.</summary>
+    Public Sub WithChild(ByVal parent As String, ByVal name As String, ByVal schemaClass As String, ByVal properties As String(), ByVal work As Action)
+        Using container As DirectoryServices.DirectoryEntry = Entry(parent), added As DirectoryServices.DirectoryEntry = container.Children.Add(name, schemaClass)
+            For i As Integer = 0 To properties.Length - 1 Step 2
+                added.Properties(properties(i)).Value = properties(i + 1)
+            Next
+            added.CommitChanges()
+        End Using
+        Try
+            work()
+        Finally
+            Using container As DirectoryServices.DirectoryEntry = Entry(parent)
+                container.Children.Remove(Entry(name & "," & parent))
+            End Using
+        End Try
+    End Sub
+
     Public Function Tree(ByVal form As Form) As TreeView
         Return DirectCast(Member(form, "TreeView1"), TreeView)
     End Function
@@ -183,5 +201,18 @@ Module Program
             RunProgram = p.WaitForExit(seconds * 1000)
             If Not RunProgram Then p.Kill()
         End Using
+    End Function
+
+    ''' <summary>Sends the event log of the programs started from here to a new folder, and returns it.</summary>
+    Public Function NewEventLog() As String
+        Dim log As String = Path.Combine(Path.GetTempPath(), "pcm-eventlog-" & Guid.NewGuid().ToString("N"))
+        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & log)
+        Return log
+    End Function
+
+    ''' <summary>The entries of that event log that hold the text.</summary>
+    Public Function Logged(ByVal log As String, ByVal text As String) As String()
+        If Not Directory.Exists(log) Then Return {}
+        Return Directory.GetFiles(log, "*", SearchOption.AllDirectories).Where(Function(f) File.ReadAllText(f).Contains(text)).ToArray()
     End Function
 End Module
