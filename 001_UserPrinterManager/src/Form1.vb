@@ -464,7 +464,7 @@ Public Class Form1
                                         For Each Printer As String In EstablishedPrinters
                                             ' Skips a user printer already taken from the location
                                             ' groups, ignoring its "D" marker.
-                                            If Printer.Trim("D"c) = "\\" & strPrintServer & "\" & strShare Then
+                                            If Printer.TrimStart("D"c) = "\\" & strPrintServer & "\" & strShare Then
                                                 PrinterExists = True
                                                 Exit For
                                             End If

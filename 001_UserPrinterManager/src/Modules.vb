@@ -184,6 +184,8 @@ Module Modules
         Catch objException As Exception
 
             Return False
+        Finally
+            objEventLog.Dispose()
         End Try
     End Function
 
@@ -225,12 +227,13 @@ Module Modules
         Try
 
 
-            Dim DomainContext = New PrincipalContext(ContextType.Domain)
-            Dim UserGroup = GroupPrincipal.FindByIdentity(DomainContext, GroupName)
-            ' A computer account's SAM name is the machine name plus "$". This checks the
-            ' computer's membership, not the user's.
-            Dim ComputerAccount = ComputerPrincipal.FindByIdentity(DomainContext, IdentityType.SamAccountName, Environment.MachineName & "$")
-            Return ComputerAccount.IsMemberOf(UserGroup)
+            Using DomainContext = New PrincipalContext(ContextType.Domain)
+                Dim UserGroup = GroupPrincipal.FindByIdentity(DomainContext, GroupName)
+                ' A computer account's SAM name is the machine name plus "$". This checks the
+                ' computer's membership, not the user's.
+                Dim ComputerAccount = ComputerPrincipal.FindByIdentity(DomainContext, IdentityType.SamAccountName, Environment.MachineName & "$")
+                Return ComputerAccount.IsMemberOf(UserGroup)
+            End Using
         Catch objException As Exception
             ' Any exception, such as no reachable domain, yields False.
             Return False
