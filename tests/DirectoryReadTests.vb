@@ -12,6 +12,10 @@ Public Class DirectoryReadTests
             Assert.Equal("Floor1 ", Status(form, "StatusLabel1").Text)
             Assert.Equal("London/Floor1", Status(form, "StatusLabel1").ToolTipText)
         End Using
+        'A root node without a domain part: the domain itself
+        Using form As Form = StartManager("Settings/Admin/RootNode", "LDAP://corp.example")
+            Assert.Contains("Printers", Tree(form).Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        End Using
     End Sub
 
     <Fact>
@@ -48,6 +52,7 @@ Public Class DirectoryReadTests
                 Assert.Equal("London Floor 1 B", Tree(form).SelectedNode.Text)
                 DirectCast(Member(form, "SearchText"), ToolStripTextBox).Text = "Lobby"
                 Assert.Empty(Click(form, "btnsearchp_Click"))
+                Assert.Equal(Cursors.Default, form.Cursor)
                 'Home with the tree scrolled down to a location below the root
                 Tree(form).SelectedNode = Tree(form).Nodes(0)
                 Tree(form).TopNode = Node(form, "Paris")
@@ -100,6 +105,11 @@ Public Class DirectoryReadTests
                                                Return DialogResult.OK
                                            End Function)
             Assert.Equal(Environment.MachineName & vbTab & grid.Rows(0).Cells(3).Value & vbTab, File.ReadAllLines(export)(1))
+            'A printer deleted since the tree loaded finds no one
+            DirectCast(Member(form, "ComboBox3"), ComboBox).Text = "Users"
+            Tree(form).SelectedNode = Gone(Node(form, "Paris"), "CN=PRN-GONE", "Printer")
+            Assert.Single(Click(form, "Button1_Click"))
+            Assert.Empty(rows())
         End Using
     End Sub
 

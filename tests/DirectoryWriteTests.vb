@@ -42,6 +42,9 @@ Public Class DirectoryWriteTests
                                  Click(form, "AssignPrinterToComputerToolStripMenuItem_Click")
                                  Assert.Contains("London Floor 1 B [Printer]", Items(form, "lbUserPrinters"))
                                  Assert.Contains("London Floor 1 B [Printer]", Items(form, "lbCompPrinters"))
+                                 Tree(form).SelectedNode = Gone(Node(form, "Paris"), "CN=PRN-GONE", "Printer")
+                                 Assert.StartsWith("Error Getting Group GUID", Click(form, "ConnectUser_Click").Single())
+                                 Assert.DoesNotContain("Gone [Printer]", Items(form, "lbUserPrinters"))
                              End Using
                              Assert.Equal(Paris1.ToUpper() & "|" & LondonMain & "|" & Floor1B, Value(UserDn, "comment"))
                              Assert.Equal(LondonMain & "|" & Floor1B, Value(ComputerDn, "comment"))
@@ -88,6 +91,9 @@ Public Class DirectoryWriteTests
                                  Tree(form).SelectedNode = Node(form, "Paris")
                                  Click(form, "SetLocationToolStripMenuItem_Click")
                                  Assert.Equal("Paris ", Status(form, "StatusLabel1").Text)
+                                 Tree(form).SelectedNode = Gone(Node(form, "Paris"), "OU=Gone", "OU")
+                                 Assert.Single(Click(form, "SetLocationToolStripMenuItem_Click"))
+                                 Assert.Equal("Paris ", Status(form, "StatusLabel1").Text)
                              End Using
                              Assert.Equal(GuidOf("OU=Paris," & Printers), Value(ComputerDn, "location"))
                          End Sub)
@@ -104,6 +110,11 @@ Public Class DirectoryWriteTests
             Tree(form).SelectedNode = Node(form, "Paris")
             Assert.StartsWith("Location Contains Child Objects", Click(form, "DeleteLocation_Click", Answer(DialogResult.Yes)).Last())
             Tree(form).SelectedNode = Node(form, "Paris", "Lyon")
+            'A computer domain that cannot be searched keeps the location
+            Dim properties As Object = Member(Module_("GlobalVar", Manager), "PGProperties")
+            properties.ComputerDomain = "nosuch.invalid"
+            Assert.StartsWith("Location in Use", Click(form, "DeleteLocation_Click", Answer(DialogResult.Yes)).Last())
+            properties.ComputerDomain = "corp.example"
             Assert.Single(Click(form, "DeleteLocation_Click", Answer(DialogResult.Yes)))
             Assert.Equal("Location Deleted.", Status(form).Text)
             Assert.DoesNotContain("Lyon", Node(form, "Paris").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
@@ -123,6 +134,11 @@ Public Class DirectoryWriteTests
             Assert.Matches("^cn=printsrv2-PAR-2-[A-Z]{3},", dn)
             Assert.Equal("Paris 2|printsrv2|PAR-2|False|False|True",
                          String.Join("|", {"Description", "PrintServer", "Share", "AutoConnect", "DefaultPrinter", "Disabled"}.Select(Function(k) Invoke(Module_("PopulatePrinters", Manager), "GetValue", Value(dn, "info"), k & ":"))))
+            'A user domain that cannot be searched keeps the printer
+            Tree(form).SelectedNode = added
+            UseSettings(True, "Settings/Admin/UserAccountDomains", "nosuch.invalid")
+            Assert.StartsWith("Printer in Use", Click(form, "DeletePrinter_Click", Answer(DialogResult.Yes)).Last())
+            UseSettings(True)
             Tree(form).SelectedNode = Node(form, "London", "London Main")
             Assert.StartsWith("Printer in Use", Click(form, "DeletePrinter_Click", Answer(DialogResult.Yes)).Last())
             Using group As DirectoryServices.DirectoryEntry = Entry(dn)
@@ -162,6 +178,13 @@ Public Class DirectoryWriteTests
                              Assert.Contains("Description:London Floor 1 Colour" & vbCrLf, info)
                              Assert.Contains("DefaultPrinter:True" & vbCrLf, info)
                          End Sub)
+        WithChild("OU=Paris," & Printers, "CN=PRN-PAR-NEW", "group", {"sAMAccountName", "PRN-PAR-NEW"}, Sub()
+            Using form As Form = StartManager()
+                Tree(form).SelectedNode = Node(form, "Paris", "Invalid Values")
+                Assert.Empty(Click(form, "GetDetails_Click", Fill("txtDescription", "Paris 2", "txtPrintServer", "printsrv2", "txtShare", "PAR-2")))
+            End Using
+            Assert.StartsWith("Description:Paris 2" & vbCrLf & "PrintServer:printsrv2" & vbCrLf & "Share:PAR-2" & vbCrLf, Value("CN=PRN-PAR-NEW,OU=Paris," & Printers, "info"))
+        End Sub)
     End Sub
 
     <Fact>
@@ -192,6 +215,13 @@ Public Class DirectoryWriteTests
                              Assert.Contains("DefaultPrinter:True", Value("CN=PRN-LON-F1-B," & Floor1, "info"))
                              Assert.Contains("DefaultPrinter:False", Value("CN=PRN-LON-F1-A," & Floor1, "info"))
                          End Sub)
+        WithChild("OU=Paris," & Printers, "CN=PRN-PAR-NEW", "group", {"sAMAccountName", "PRN-PAR-NEW"}, Sub()
+            Using form As Form = StartManager()
+                Tree(form).SelectedNode = Node(form, "Paris", "Invalid Values")
+                Assert.Empty(Click(form, "DisablePrinter_Click"))
+            End Using
+            Assert.Equal("Disabled:False" & vbCrLf, Value("CN=PRN-PAR-NEW,OU=Paris," & Printers, "info"))
+        End Sub)
     End Sub
 
     <Fact>
@@ -213,6 +243,9 @@ Public Class DirectoryWriteTests
                                  Click(form, "btnClearAtt_Click", Answer(DialogResult.OK))
                                  Assert.Equal("User Attribute Cleared.", Status(form).Text)
                                  Assert.Null(Value(UserDn, "comment"))
+                                 SearchServiceDesk(form, "Computer", "no-such-pc")
+                                 Click(form, "ConnectComputer_Click")
+                                 Assert.DoesNotContain("London Floor 1 B [Printer]", Items(form, "HelpDPrinters"))
                              End Using
                          End Sub)
     End Sub

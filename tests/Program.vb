@@ -78,7 +78,9 @@ Module Program
                                        For Each dialog As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal AndAlso seen.Add(f)).ToArray()
                                            Dim text As Object = dialog.GetType().GetField("msgbox_text", Flags)?.GetValue(dialog)
                                            If text IsNot Nothing Then shown.Add(dialog.Text & ": " & CStr(text))
-                                           dialog.DialogResult = If(pending.Count > 0, pending.Dequeue()(dialog), DialogResult.OK)
+                                           'Answered once the tick is over, so that a dialog the answer opens is answered in turn
+                                           Dim answer As Func(Of Form, DialogResult) = If(pending.Count > 0, pending.Dequeue(), Function(f) DialogResult.OK)
+                                           dialog.BeginInvoke(Sub() dialog.DialogResult = answer(dialog))
                                        Next
                                    End Sub
             timer.Start()
@@ -166,6 +168,11 @@ Module Program
             End Using
         End Try
     End Sub
+
+    ''' <summary>A node of the tree for a location or printer that was deleted after the tree loaded.</summary>
+    Public Function Gone(ByVal parent As TreeNode, ByVal rdn As String, ByVal image As String) As TreeNode
+        Return parent.Nodes.Add("LDAP://" & rdn & "," & parent.Name.Substring("LDAP://".Length), "Gone", image, image)
+    End Function
 
     Public Function Tree(ByVal form As Form) As TreeView
         Return DirectCast(Member(form, "TreeView1"), TreeView)

@@ -215,7 +215,7 @@ Partial Public Class FrmMain
 
                 'Get the Domain Name from Rootnode which is stripped for Printer search
                 code = RootNode.ToUpper.IndexOf(",DC=")
-                If code <> 0 Then
+                If code <> -1 Then
                     Domain = RootNode.Substring(code, (RootNode.Length - code))
                     Domain = Domain.Replace(",DC=", ".")
                     RootNodeDomain = Domain.Trim("."c)

@@ -107,6 +107,7 @@ Partial Public Class FrmMain
             Catch ex As Exception
                 Me.Cursor = Cursors.Default
                 MessageBox.Show(ex.Message, "Error Getting Group GUID")
+                Exit Sub
             End Try
 
             Try
@@ -284,6 +285,10 @@ Partial Public Class FrmMain
                     End If
                     ObjGroup.Properties(strGroupName).Value = computerPrinter
                     ObjGroup.CommitChanges()
+                Else
+                    ' Nothing was written, so the printer is not listed either.
+                    Me.Cursor = Cursors.Default
+                    Exit Sub
                 End If
 
                 Dim arr() As String = {TreeView1.SelectedNode.Text, EncodeGuidList}

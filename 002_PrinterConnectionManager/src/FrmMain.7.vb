@@ -406,7 +406,11 @@ Partial Public Class FrmMain
                 strLocationCode = gu.ToString()
                 oU.Dispose()
             End If
-        Catch
+        Catch ex As Exception
+            ' Without the GUID the filter would match every account that has the attribute set.
+            Me.Cursor = Cursors.Default
+            MessageBox.Show(ex.Message, "Error Getting Group GUID")
+            Exit Sub
         End Try
         Try
             Select Case ComboBox3.Text

@@ -140,6 +140,7 @@ Partial Public Class FrmMain
 
                     ' When the printer's OU is the root itself, there is no level to walk.
                     If TreeView1.Nodes(0).Name.Substring(7) = nextnode Then
+                        Me.Cursor = Cursors.Default
                         Exit Sub
                     Else
                         pos = InStr(nextnode, TreeView1.Nodes(0).Name.Substring(7), CompareMethod.Text)

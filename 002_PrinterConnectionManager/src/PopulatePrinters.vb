@@ -270,7 +270,7 @@ Module PopulatePrinters
         Try
             Dim strDomain As DirectoryEntry = New DirectoryEntry(ADSPATH, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
             'get the current value fromm ad
-            strValues = strDomain.Properties(GlobalVar.GroupProperty).Value
+            strValues = strDomain.Properties(GlobalVar.GroupProperty).Value & ""
 
             'split the kvp set into an array
             arrValues = strValues.Split(GlobalVar.Delimiter)
@@ -1308,7 +1308,8 @@ Module PopulatePrinters
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error Checking for Location usage")
-            Return False
+            ' A failed search reports the location as in use, so it is never deleted on an error.
+            Return True
         End Try
         Return False
     End Function
@@ -1514,7 +1515,8 @@ Module PopulatePrinters
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error Checking for Printer usage")
-            Return False
+            ' A failed search reports the printer as in use, so it is never deleted on an error.
+            Return True
         End Try
         Return False
     End Function

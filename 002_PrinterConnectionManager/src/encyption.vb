@@ -151,8 +151,14 @@ Module encyption
             ' will be, allocate the buffer long enough to hold ciphertext; 
             ' plaintext is never longer than ciphertext. 
             Dim plainTextBytes(cipherTextBytes.Length) As Byte
-            ' Start decrypting. 
-            Dim decryptedByteCount As Integer = cryptoStream.Read(plainTextBytes, 0, plainTextBytes.Length)
+            ' Start decrypting. A read may return fewer bytes than asked for, so it is repeated
+            ' until the stream ends.
+            Dim decryptedByteCount As Integer = 0
+            Dim readCount As Integer
+            Do
+                readCount = cryptoStream.Read(plainTextBytes, decryptedByteCount, plainTextBytes.Length - decryptedByteCount)
+                decryptedByteCount += readCount
+            Loop While readCount > 0
             ' Close both streams. 
             memoryStream.Close()
             ' Bytes past decryptedByteCount are never decoded, since only that many are passed to

@@ -408,6 +408,7 @@ Partial Public Class FrmMain
                 entry.Dispose()
             Catch ex As Exception
                 MessageBox.Show(ex.Message, "Error getting Location Info")
+                Exit Sub
             End Try
 
             Try

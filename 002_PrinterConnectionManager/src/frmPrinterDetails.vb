@@ -19,7 +19,7 @@ Public Class frmPrinterDetails
 
             ' The default-printer mark is read before the value is rewritten, because this dialog
             ' has no control for it and the rewrite must carry it over.
-            Dim GroupName As String = oEntry.Properties(GroupProperty)(0).ToString
+            Dim GroupName As String = oEntry.Properties(GroupProperty).Value & ""
             If GetValue(GroupName, strDefaultPrinter) = "True" Then
                 sDefaultPrinter = "True"
             Else
@@ -114,6 +114,8 @@ Public Class frmPrinterDetails
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Getting Printers")
+            ' The empty fields must not be saved over the stored settings.
+            OK_Button.Enabled = False
         Finally
         End Try
 
