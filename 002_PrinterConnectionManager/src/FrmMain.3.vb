@@ -559,7 +559,7 @@ Partial Public Class FrmMain
                             objRoot2 = New DirectoryEntry("LDAP://" & DomainLDAP)
 
                             strFilter2 = "(&(objectClass=Group)(" & strFilter2 & "))"
-                            objSearcher2 = New DirectorySearcher(objRoot, strFilter2)
+                            objSearcher2 = New DirectorySearcher(objRoot2, strFilter2)
                             objSearcher2.PropertiesToLoad.Add(GroupProperty)
                             objResults2 = objSearcher2.FindOne
 
@@ -607,6 +607,8 @@ Partial Public Class FrmMain
 
                             End If
 
+                            objRoot2.Dispose()
+                            objSearcher2.Dispose()
 
                         Next
 
@@ -769,6 +771,7 @@ Partial Public Class FrmMain
             Cursor = Cursors.Default
 
         Catch ex As Exception
+            Cursor = Cursors.Default
             MessageBox.Show(ex.Message, "Error Disconnecting...")
         End Try
 

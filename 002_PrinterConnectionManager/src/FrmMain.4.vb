@@ -219,6 +219,8 @@ Partial Public Class FrmMain
                                 arrColumvalues = Nothing
                                 objGUID = Nothing
                             End If
+                            searcher1.Dispose()
+                            entry1.Dispose()
                         Next
                     End If
                 End If
@@ -244,9 +246,9 @@ Partial Public Class FrmMain
                 Dim filter As String = "(SAMAccountName=" & System.Environment.MachineName & "$)"
                 Dim searcher As DirectorySearcher = New DirectorySearcher(entry, filter)
                 If strLocationProperty.Length <> 0 Then
-                    searcher.PropertiesToLoad.Add(strADPropertyName)
+                    searcher.PropertiesToLoad.Add(strLocationProperty)
                 End If
-                searcher.PropertiesToLoad.Add(strLocationProperty)
+                searcher.PropertiesToLoad.Add(strADPropertyName)
                 Dim result As SearchResult = searcher.FindOne()
 
                 If Not IsNothing(result) Then
@@ -303,6 +305,8 @@ Partial Public Class FrmMain
                                 arrColumvalues = Nothing
                                 objGUID = Nothing
                             End If
+                            searcher1.Dispose()
+                            entry1.Dispose()
                         Next
                     End If
                 End If

@@ -38,11 +38,10 @@ Partial Public Class FrmMain
             Exit Sub
         End If
 
-        ' The cursor is set before the checks, so every early exit below has to reset it.
-        Me.Cursor = Cursors.WaitCursor
-
         ' An empty attribute name in the settings leaves this button doing nothing.
         If strGroupName.Length > 0 Then
+            ' The cursor is set before the checks, so every early exit below has to reset it.
+            Me.Cursor = Cursors.WaitCursor
 
             ' On TabPage2 the target is the account typed in txtSearchName. Otherwise it is the
             ' current Windows user and domain.
@@ -116,6 +115,7 @@ Partial Public Class FrmMain
                 adSearch.Filter = "(&(objectCategory=User)(SAMAccountName=" & EscapeLdapFilterValue(StrUserName) & "))"
                 adSearch.SearchScope = DirectoryServices.SearchScope.Subtree
                 Dim userSearchResult As SearchResult = adSearch.FindOne()
+                ObjGroup.Dispose()
                 ' On TabPage2 the bind always uses ClientAccount with GlobalVar.PasswordText.
                 ' Otherwise UserAttributeAccessAcount picks the credentials, and any value other
                 ' than CurrentUser uses ClientAccount with ClientPassword.
@@ -265,6 +265,7 @@ Partial Public Class FrmMain
                 If Not IsNothing(compResult) Then
                     ' The computer object is always bound with ClientAccount and
                     ' GlobalVar.PasswordText, whichever tab is active.
+                    ObjGroup.Dispose()
                     ObjGroup = New DirectoryEntry(compResult.Path, GlobalVar.PGProperties.ClientAccount, GlobalVar.PasswordText)
                     If Not IsNothing(ObjGroup.Properties(strGroupName).Value) Then
                         'Check for Clean up Duties

@@ -119,7 +119,7 @@ Partial Public Class FrmMain
             fileCheck = XML.Read_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "UpdateFileVersion", "1.0")
             FileNet = XML.Read_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "UpdateFileLocation", "False")
             netCheck = ""
-            netCheck = XML.Read_XML_Value(FileNet, "Settings/Admin", "FileUpdateVersion", "1.0")
+            netCheck = XML.Read_XML_Value(FileNet, "Settings/Admin", "UpdateFileVersion", "1.0")
             ' The versions are compared as text, so "1.1" and "1.10" count as different.
             If fileCheck <> netCheck Then
                 ' strPath needs at least six characters; a shorter one throws, and the catch below
@@ -278,6 +278,7 @@ Partial Public Class FrmMain
             Next
             Me.Cursor = Cursors.Default
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
             MessageBox.Show(ex.Message, "Error Disconnecting...")
         End Try
 

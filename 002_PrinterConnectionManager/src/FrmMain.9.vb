@@ -101,10 +101,9 @@ Partial Public Class FrmMain
 
                 Next searchResult
 
-                ' The literal "True" is checked here, while the loop uses CBool. A multi-match in
-                ' non-exact mode opens the dialog. An empty strSelectedPrinter afterwards means
-                ' nothing was chosen, and the tree is left alone.
-                If SearchResults.Count > 1 And exactvalue <> "True" Then
+                ' A multi-match in non-exact mode opens the dialog. An empty strSelectedPrinter
+                ' afterwards means nothing was chosen, and the tree is left alone.
+                If SearchResults.Count > 1 And Not CBool(exactvalue) Then
                     StatusLabel.Text = SearchResults.Count.ToString & " printers match."
                     Dim Search As New frmSearchResult()
                     Search.ShowDialog(Me)
@@ -119,6 +118,7 @@ Partial Public Class FrmMain
                 Else
                     StatusLabel.Text = msgNoPrinter
                 End If
+                SearchResults.Dispose()
 
 
                 Dim currentnode As String = ""

@@ -753,6 +753,7 @@ Module PopulatePrinters
                     strvalues = objUnderSearchResult.GetDirectoryEntry.Properties(ComputerAttrib).Value
                     If Not ComputerLoc.Length = 0 Then strLocation = objUnderSearchResult.GetDirectoryEntry.Properties(ComputerLoc).Value
                     objUserSearcher.Dispose()
+                    DirEntry.Dispose()
 
                     If Not IsNothing(strvalues) Then
                         'split the kvp's up
@@ -821,11 +822,11 @@ Module PopulatePrinters
                                 item = Nothing
                                 ThisGUID = Nothing
 
-                                DirEntry.Dispose()
-                                objUserSearcher.Dispose()
                                 objGroupSearchResult = Nothing
 
                             End If
+                            DirEntry.Dispose()
+                            objUserSearcher.Dispose()
                         Next
                     End If
 
@@ -972,6 +973,7 @@ Module PopulatePrinters
 
                     'dispose of service connection
                     objUserSearcher.Dispose()
+                    DirEntry.Dispose()
 
                     If Not IsNothing(strValues) Then
                         'split the kvp's up
@@ -1024,6 +1026,8 @@ Module PopulatePrinters
                                 item = Nothing
                                 ThisGUID = Nothing
                             End If
+                            DirEntry.Dispose()
+                            objUserSearcher.Dispose()
 
                         Next
                     End If

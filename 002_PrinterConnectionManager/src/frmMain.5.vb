@@ -431,6 +431,7 @@ Partial Public Class FrmMain
                 If Not IsNothing(sr) Then
                     ' The search runs under the current logon. The write binds to the found
                     ' account with the configured client account.
+                    rootEntry.Dispose()
                     rootEntry = New DirectoryEntry(sr.Path, PGProperties.ClientAccount, PasswordText)
                     rootEntry.Properties(strLocationAttribute).Value = strComputerName
                     rootEntry.CommitChanges()

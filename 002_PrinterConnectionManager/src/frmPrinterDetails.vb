@@ -31,6 +31,7 @@ Public Class frmPrinterDetails
             oEntry.Properties(GroupProperty).Value = "Description:" + txtDescription.Text + Delimiter + "PrintServer:" + txtPrintServer.Text + Delimiter + "Share:" + txtShare.Text + Delimiter + "AutoConnect:" + CStr(chkReconnect.Checked) + Delimiter + "Disabled:" + CStr(chkDisabled.Checked) + Delimiter + "DefaultPrinter:" + sDefaultPrinter + Delimiter
             ' Nothing is written to the directory until CommitChanges.
             oEntry.CommitChanges()
+            oEntry.Dispose()
 
             FrmMain.TreeView1.SelectedNode.Text = txtDescription.Text
 
@@ -117,6 +118,7 @@ Public Class frmPrinterDetails
             ' The empty fields must not be saved over the stored settings.
             OK_Button.Enabled = False
         Finally
+            oEntry.Dispose()
         End Try
 
     End Sub
