@@ -12,7 +12,7 @@ Module Defs
     ''' <summary>
     ''' This one equals the Description of UserADAttribute, not its DisplayName.
     ''' </summary>
-    Public Const ADUSerAttrib As String = "AD Attribute to use for user info"
+    Public Const ADUserAttrib As String = "AD Attribute to use for user info"
     Public Const RCSet_Location As String = "Set Location"
     ''' <summary>
     ''' Matches the DisplayName of AssignComputer, which reads "Assign Printer".

@@ -33,9 +33,8 @@ Partial Public Class FrmMain
         Else
             intResult = MessageBox.Show("This will remove the printer: " & Me.TreeView1.SelectedNode.Text & vbNewLine & " from all selected Users/Computers", "Remove Printer...", MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
             Try
-                ' A return value of 1 is DialogResult.OK, and Cancel returns 2, so only OK goes
-                ' on.
-                If intResult = 1 Then
+                ' Only OK goes on.
+                If intResult = DialogResult.OK Then
                     'Remove the Printer
                     de = New DirectoryEntry(Me.TreeView1.SelectedNode.Name)
                     ' Only the printer's GUID string is needed in the loop, so the entry is
@@ -99,7 +98,7 @@ Partial Public Class FrmMain
         Else
             intResult = MessageBox.Show("This will remove the location settings from all selected PC's", "Remove Location Setting...", MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
             Try
-                If intResult = 1 Then
+                If intResult = DialogResult.OK Then
                     'Remove the Site Info...
                     For Each strMagicValue In Me.DataGridView1.Rows
                         If strMagicValue.Cells(0).Value = True Then

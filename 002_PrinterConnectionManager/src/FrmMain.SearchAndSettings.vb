@@ -121,7 +121,6 @@ Partial Public Class FrmMain
                 SearchResults.Dispose()
 
 
-                Dim currentnode As String = ""
                 Dim nextnode As String = ""
                 Dim pos As Integer = 0
                 Dim x As Integer = 0
@@ -243,8 +242,8 @@ Partial Public Class FrmMain
             ' The placeholder is restored only for an empty box. Any real text, including "Search"
             ' typed by hand, is left alone.
             If SearchText.Text = "" Then
-                Dim fontcolor As New System.Drawing.Font("Segoe UI", 9, FontStyle.Italic)
-                SearchText.Font = fontcolor
+                Dim fontitalic As New System.Drawing.Font("Segoe UI", 9, FontStyle.Italic)
+                SearchText.Font = fontitalic
                 SearchText.ForeColor = Color.Gray
                 SearchText.Text = "Search"
             End If
@@ -273,19 +272,19 @@ Partial Public Class FrmMain
 
             Select Case changeditem
 
-                Case "Active Directory OU"
-                    XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "RootNode", CStr(e.ChangedItem.Value.ToString))
+                Case Defs.Root_OU
+                    XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "RootNode", e.ChangedItem.Value.ToString)
 
-                Case "Client account"
-                    XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "UserAccount", CStr(e.ChangedItem.Value.ToString))
+                Case Defs.Client_Account
+                    XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "UserAccount", e.ChangedItem.Value.ToString)
 
-                Case "Client account password"
+                Case Defs.Client_Password
                     ' The password is passed through WriteEncrypt before it is stored, never
                     ' written as entered.
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "Password", WriteEncrypt(GlobalVar.EncryptItem.Password, e.ChangedItem.Value.ToString))
 
-                Case "Hide Tool bar"
-                    XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client/Toolbar", "HideToolbar", CStr(e.ChangedItem.Value.ToString))
+                Case Defs.Hide_Toolbar
+                    XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client/Toolbar", "HideToolbar", e.ChangedItem.Value.ToString)
 
                     ' Boolean values arrive from the grid as "True" or "False" text. Any other
                     ' text counts as not hidden.
@@ -295,8 +294,8 @@ Partial Public Class FrmMain
                         ToolStrip1.Visible = True
                     End If
 
-                Case "Hide Home button"
-                    XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client/Toolbar", "HideHomeButton", CStr(e.ChangedItem.Value.ToString))
+                Case Defs.Home_Button
+                    XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client/Toolbar", "HideHomeButton", e.ChangedItem.Value.ToString)
 
                     If e.ChangedItem.Value.ToString = "True" Then
                         btnHome.Visible = False
@@ -304,8 +303,8 @@ Partial Public Class FrmMain
                         btnHome.Visible = True
                     End If
 
-                Case "Hide Search function button"
-                    XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client/Toolbar", "HideSearch", CStr(e.ChangedItem.Value.ToString))
+                Case Defs.Hide_Search
+                    XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client/Toolbar", "HideSearch", e.ChangedItem.Value.ToString)
 
                     ' The search box, its button and the separator are hidden and shown together,
                     ' so no stray separator is left behind.
@@ -319,7 +318,7 @@ Partial Public Class FrmMain
                         ToolStripSeparator1.Visible = True
                     End If
 
-                Case "Hide Font Size button"
+                Case Defs.Hide_Font
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client/Toolbar", "HideFontSize", e.ChangedItem.Value.ToString)
 
                     If e.ChangedItem.Value.ToString = "True" Then
@@ -330,85 +329,85 @@ Partial Public Class FrmMain
                         ToolStripComboBox1.Visible = True
                     End If
 
-                Case "Treeview Root Node Display Name"
-                    XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "RootNodeName", CStr(e.ChangedItem.Value.ToString))
+                Case Defs.TreeViewDisplayName
+                    XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "RootNodeName", e.ChangedItem.Value.ToString)
                     tn = TreeView1.Nodes(0)
                     ' Only the display text changes. The node Name keeps the ADsPath that search
                     ' navigation relies on.
                     tn.Text = e.ChangedItem.Value.ToString
 
-                Case "Domain - User"
+                Case Defs.Domain_User
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "UserDomain", e.ChangedItem.Value.ToString)
 
-                Case "Domain - Computer"
+                Case Defs.Domain_Computer
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "ComputerDomain", e.ChangedItem.Value.ToString)
 
-                Case "AD Attribute - Computer"
+                Case Defs.ADAttributeComputer
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "ComputerAttribute", e.ChangedItem.Value.ToString)
 
-                Case "AD Attribute - Location"
+                Case Defs.ADAttributeLocation
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "LocationAttribute", e.ChangedItem.Value.ToString)
 
-                Case "AD Attribute - User"
+                Case Defs.ADAttributeUser
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "UserAttribute", e.ChangedItem.Value.ToString)
 
                 Case "Prompt users to set location"
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "SetLocationPrompt", e.ChangedItem.Value.ToString)
 
-                Case "Set Location"
+                Case Defs.RCSet_Location
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "SetLocation", e.ChangedItem.Value.ToString)
 
-                Case "Assign Printer"
+                Case Defs.RCAssignComputer
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "AssignComputer", e.ChangedItem.Value.ToString)
 
-                Case "Assign User"
+                Case Defs.RCAssignUser
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "AssignUser", e.ChangedItem.Value.ToString)
 
-                Case "Connect Printer"
+                Case Defs.RCConnectPrinter
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "ConnectPrinter", e.ChangedItem.Value.ToString)
 
-                Case "Listbox label - All Printers"
+                Case Defs.ListboxAllPrinters
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "AllPrintersText", e.ChangedItem.Value.ToString())
                     Label13.Text = e.ChangedItem.Value.ToString()
 
-                Case "Listbox label - User Printers"
+                Case Defs.ListBoxUserPrinters
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "UserPrintersText", e.ChangedItem.Value.ToString())
                     Label2.Text = e.ChangedItem.Value.ToString()
 
-                Case "Listbox label - Computer Printers"
+                Case Defs.ListBoxComputerPrinters
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "ComputerPrintersText", e.ChangedItem.Value.ToString())
                     Label1.Text = e.ChangedItem.Value.ToString()
 
-                Case "Font Default Size"
+                Case Defs.DFontSize
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "FontSize", e.ChangedItem.Value.ToString())
 
-                Case "File location"
+                Case Defs.UpdateFile
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "UpdateFileLocation", e.ChangedItem.Value.ToString)
 
-                Case "File Version"
+                Case Defs.sFileVersion
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "UpdateFileVersion", e.ChangedItem.Value.ToString)
 
-                Case "Group - PCM Admin"
+                Case Defs.Admin_Group
                     ' Group names are stored through WriteEncrypt, each under its own EncryptItem,
                     ' as the password is.
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "AdminGroup", WriteEncrypt(GlobalVar.EncryptItem.AdminGroup, e.ChangedItem.Value.ToString))
 
-                Case "Group - Service Desk"
+                Case Defs.ServiceDesk_Group
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "HelpDeskGroup", WriteEncrypt(GlobalVar.EncryptItem.ServiceDeskGroup, e.ChangedItem.Value.ToString))
 
-                Case "Do not remove printers list"
+                Case Defs.DoNotRemovePrinter
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "DoNotRemove", e.ChangedItem.Value.ToString())
 
-                Case "Do not remove any printers"
+                Case Defs.DoNotRemoveAny
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "DoNotRemovePrinters", e.ChangedItem.Value.ToString())
 
-                Case "Show errors on startup"
+                Case Defs.Show_Errors
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Client", "ShowErrors", e.ChangedItem.Value.ToString())
 
-                Case "Multi Domain - Domain names"
+                Case Defs.Multi_Domain
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "UserAccountDomains", e.ChangedItem.Value.ToString)
 
-                Case "Application Title"
+                Case Defs.App_Title
                     XML.Write_XML_Value(GlobalVar.strXMLFile, "Settings/Admin/License", "Title", e.ChangedItem.Value.ToString)
                     Me.Text = e.ChangedItem.Value.ToString
 

@@ -8,10 +8,6 @@ Imports System.Printing
 Partial Public Class FrmMain
     Inherits System.Windows.Forms.Form
 
-#Region "Variables"
-
-#End Region
-
     Private Sub btnClearAtt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClearAtt.Click
         Dim bResult As Boolean
         Dim iResult As Integer
@@ -21,8 +17,8 @@ Partial Public Class FrmMain
                 iResult = MessageBox.Show("This will clear the Attribute from the Computer Object." & vbCrLf & "All printers " & _
                                           "and location data will be removed for this PC", "Clear Computer Settings", MessageBoxButtons.OKCancel, _
                                           MessageBoxIcon.Warning)
-                ' 1 is the value of DialogResult.OK; Cancel returns 2 and nothing is cleared.
-                If iResult = 1 Then
+                ' Cancel clears nothing.
+                If iResult = DialogResult.OK Then
                     bResult = ClearPCAttribute(txtSearchName.Text, False)
                     If bResult = True Then
                         HelpDPrinters.Clear()
@@ -39,8 +35,8 @@ Partial Public Class FrmMain
             If ComboBox1.Text = "User" Then
                 iResult = MessageBox.Show("This will clear the Attribute from the User Object." & vbCrLf & "All printer data will be removed for this User", "Clear User Settings", MessageBoxButtons.OKCancel, _
                                           MessageBoxIcon.Warning)
-                ' Only OK (1) clears the user attribute.
-                If iResult = 1 Then
+                ' Only OK clears the user attribute.
+                If iResult = DialogResult.OK Then
                     bResult = ClearUserAttribute(txtSearchName.Text)
                     If bResult = True Then
                         HelpDPrinters.Clear()
@@ -144,8 +140,8 @@ Partial Public Class FrmMain
         If TreeView1.SelectedNode.SelectedImageKey <> "OU" Then
             Result = MessageBox.Show("Sure to Delete this Printer" & vbCrLf & TreeView1.SelectedNode.Text, "Delete Printer", MessageBoxButtons.YesNo, _
                                       MessageBoxIcon.Question)
-            ' 6 is the value of DialogResult.Yes; any other answer leaves the printer alone.
-            If Result = 6 Then
+            ' Any answer other than Yes leaves the printer alone.
+            If Result = DialogResult.Yes Then
                 Me.Cursor = Cursors.WaitCursor
                 StatusLabel.Text = "Checking if printer assigned..."
                 Me.Refresh()

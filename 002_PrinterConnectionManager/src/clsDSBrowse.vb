@@ -20,11 +20,11 @@ Public Class clsDSBrowse : Inherits UITypeEditor
         ' Size must equal the marshalled size of DsBrowseInfo, so keep it in step with any
         ' change to that structure.
         dsbi.Size = Marshal.SizeOf(GetType(Defs.DsBrowseInfo))
-        dsbi.PathSize = 256
+        dsbi.PathSize = Defs.DsBrowseInfo.MAX_PATH
         dsbi.Caption = "Select Root OU"
         dsbi.Title = "Select a OU from the list."
-        dsbi.ReturnFormat = 1
-        dsbi.Flags = &H90000
+        dsbi.ReturnFormat = Defs.LibWrap.ADS_FORMAT_WINDOWS
+        dsbi.Flags = Defs.LibWrap.DSBI_ENTIREDIRECTORY
         dsbi.Root = "LDAP:"
         dsbi.Path = New String(vbNullChar, 257)
         ' Owning the dialog by the main form keeps it above that window while it is open.
@@ -32,9 +32,8 @@ Public Class clsDSBrowse : Inherits UITypeEditor
 
         ReturnVal = Defs.LibWrap.DsBrowseForContainerW(dsbi)
 
-        ' Only a result of 1 replaces the value; otherwise the value passed in is returned
-        ' unchanged.
-        If ReturnVal = 1 Then
+        ' Only BrowseOk replaces the value; otherwise the value passed in is returned unchanged.
+        If ReturnVal = Defs.LibWrap.BrowseStatus.BrowseOk Then
             value = dsbi.Path
         End If
 
