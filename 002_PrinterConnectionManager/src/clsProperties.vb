@@ -40,7 +40,7 @@ Public Class clsProperties
     Private _AssignUser As String = Read_XML_Value(strXMLFile, "Settings/Client", "AssignUser", "Enabled")
     Private _AssignComputer As String = Read_XML_Value(strXMLFile, "Settings/Client", "AssignComputer", "Enabled")
     Private _SetLocation As String = Read_XML_Value(strXMLFile, "Settings/Client", "SetLocation", "Enabled")
-    Private _RootNodeDispalyName As String = Read_XML_Value(strXMLFile, "Settings/Admin", "RootNodeName", "Locations")
+    Private _RootNodeDisplayName As String = Read_XML_Value(strXMLFile, "Settings/Admin", "RootNodeName", "Locations")
     Private _ListboxlabelUserPrinters As String = Read_XML_Value(strXMLFile, "Settings/Client", "UserPrintersText", "User Printers")
     Private _ListboxlabelComputerPrinters As String = Read_XML_Value(strXMLFile, "Settings/Client", "ComputerPrintersText", "Computer Printers")
     Private _ListboxlabelAllPrinters As String = Read_XML_Value(strXMLFile, "Settings/Client", "AllPrintersText", "All Printers on Computer")
@@ -215,8 +215,6 @@ Public Class clsProperties
             ' that list must hold at least one item before this getter runs, since Item(0) is read
             ' on this path. An empty string is not Nothing and is returned as it is.
             If IsNothing(_UserADAttribute) Then
-                If Defs.ADAttributeList.Count > 0 Then
-                End If
                 s = Defs.ADAttributeList.Item(0)
             Else
                 s = _UserADAttribute
@@ -239,8 +237,6 @@ Public Class clsProperties
             ' Same fallback as the user attribute, taken from Defs.ADComputerAttributeList, which
             ' must likewise be filled first.
             If IsNothing(_ComputerADAttribute) Then
-                If Defs.ADComputerAttributeList.Count > 0 Then
-                End If
                 s = Defs.ADComputerAttributeList.Item(0)
             Else
                 s = _ComputerADAttribute
@@ -263,8 +259,6 @@ Public Class clsProperties
             ' Draws on the same computer attribute list as ComputerADAttribute. When both fields
             ' are Nothing, both properties return the same first entry.
             If IsNothing(_ComputerLocationAttribute) Then
-                If Defs.ADComputerAttributeList.Count > 0 Then
-                End If
                 s = Defs.ADComputerAttributeList.Item(0)
             Else
                 s = _ComputerLocationAttribute
@@ -344,10 +338,10 @@ Public Class clsProperties
         System.ComponentModel.DefaultValueAttribute("Locations")> _
     Public Property RootNodeDisplayName() As String
         Get
-            Return _RootNodeDispalyName
+            Return _RootNodeDisplayName
         End Get
         Set(ByVal Value As String)
-            _RootNodeDispalyName = Value
+            _RootNodeDisplayName = Value
         End Set
     End Property
 
