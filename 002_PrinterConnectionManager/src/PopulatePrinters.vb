@@ -25,40 +25,40 @@ Module PopulatePrinters
         Dim intLoop As Integer
 
         Dim strValues As String
-        Dim strDomain As String = ""
-        Dim strADSPath As String = ""
-        Dim SamComputer As String = ""
+        Dim strAccountPath As String = ""
+        Dim strNewValues As String = ""
+        Dim strUserName As String = ""
         If Not ComputerAtt Then
             Try
-                Dim userADAtribute As String
+                Dim userADAttribute As String
                 Dim userDomain As String
                 'get the user printers attribute
-                userADAtribute = GlobalVar.PGProperties.UserADAttribute
+                userADAttribute = GlobalVar.PGProperties.UserADAttribute
                 'get the users domain
                 userDomain = GetUserDomain(SAMAccountName)
 
                 'Make sure there was an attribute returned
-                If userADAtribute <> "" Then
+                If userADAttribute <> "" Then
                     'connect to this domain
                     DirEntry2 = New DirectoryEntry("LDAP://" & userDomain)
                     'get just the login name
-                    SamComputer = GetUserName(SAMAccountName)
+                    strUserName = GetUserName(SAMAccountName)
 
                     'get the properties from the user account
-                    Dim strFilter As String = "(SAMAccountName=" & EscapeLdapFilterValue(SamComputer) & ")"
+                    Dim strFilter As String = "(SAMAccountName=" & EscapeLdapFilterValue(strUserName) & ")"
                     Dim objUserSearcher As New DirectorySearcher(DirEntry2, strFilter)
                     'we only need the one attribute
 
-                    objUserSearcher.PropertiesToLoad.Add(userADAtribute)
+                    objUserSearcher.PropertiesToLoad.Add(userADAttribute)
                     'Only the first match
-                    Dim objUnderSearchResult As SearchResult = objUserSearcher.FindOne()
+                    Dim objSearchResult As SearchResult = objUserSearcher.FindOne()
                     'if there is no user match then results will be empty
-                    If Not IsNothing(objUnderSearchResult) Then
+                    If Not IsNothing(objSearchResult) Then
                         'get the value in the attribute
-                        strValues = objUnderSearchResult.GetDirectoryEntry.Properties(userADAtribute).Value
+                        strValues = objSearchResult.GetDirectoryEntry.Properties(userADAttribute).Value
 
                         'path to the user account
-                        strDomain = objUnderSearchResult.GetDirectoryEntry.Path
+                        strAccountPath = objSearchResult.GetDirectoryEntry.Path
 
                         'split the value into the array
                         Dim arrValues As String() = strValues.Split("|")
@@ -69,32 +69,32 @@ Module PopulatePrinters
                             ' it is the uppercase default. For example, stored "AB…|cd…" with
                             ' "ab…" passed leaves "cd…".
                             If UCase(arrValues(intLoop)) <> UCase(strGuid) Then
-                                strADSPath = strADSPath & arrValues(intLoop) & "|"
+                                strNewValues = strNewValues & arrValues(intLoop) & "|"
                             End If
                         Next
 
                         'get rid of extra delimitors
-                        If strADSPath.Length > 2 Then strADSPath = strADSPath.Remove(strADSPath.Length - 1)
+                        If strNewValues.Length > 2 Then strNewValues = strNewValues.Remove(strNewValues.Length - 1)
                         ' If no entries are left, the attribute is set to Nothing, which clears it
                         ' instead of writing an empty string.
-                        If strADSPath.Length = 0 Then strADSPath = Nothing
+                        If strNewValues.Length = 0 Then strNewValues = Nothing
 
                         'dispose of search
                         objUserSearcher.Dispose()
 
                         'connect and make change
-                        DirEntry = New DirectoryEntry(strDomain, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
+                        DirEntry = New DirectoryEntry(strAccountPath, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
                         ' The search used the current credentials, but the write uses the
                         ' configured client account, so that account needs write rights on the
                         ' attribute.
-                        DirEntry.Properties(userADAtribute).Value = strADSPath
+                        DirEntry.Properties(userADAttribute).Value = strNewValues
                         DirEntry.CommitChanges()
                         DirEntry.Dispose()
 
                         'dispose of connection
                         DirEntry2.Dispose()
                         objUserSearcher.Dispose()
-                        objUnderSearchResult = Nothing
+                        objSearchResult = Nothing
                         'we are good
                         Return True
                     Else
@@ -137,14 +137,14 @@ Module PopulatePrinters
 
                     objUserSearcher.PropertiesToLoad.Add(CompADAttribute)
                     'Only the first match
-                    Dim objUnderSearchResult As SearchResult = objUserSearcher.FindOne()
+                    Dim objSearchResult As SearchResult = objUserSearcher.FindOne()
                     'if there is no match then results will be empty
-                    If Not IsNothing(objUnderSearchResult) Then
+                    If Not IsNothing(objSearchResult) Then
                         'get the value in the attribute
-                        strValues = objUnderSearchResult.GetDirectoryEntry.Properties(CompADAttribute).Value
+                        strValues = objSearchResult.GetDirectoryEntry.Properties(CompADAttribute).Value
 
                         'path to the computer account
-                        strDomain = objUnderSearchResult.GetDirectoryEntry.Path
+                        strAccountPath = objSearchResult.GetDirectoryEntry.Path
 
                         'split the value into the array
                         Dim arrValues As String() = strValues.Split("|")
@@ -152,19 +152,19 @@ Module PopulatePrinters
                         'loop through and remove this one 
                         For intLoop = 0 To UBound(arrValues)
                             If arrValues(intLoop).ToUpper() <> strGuid.ToUpper() Then
-                                strADSPath = strADSPath & arrValues(intLoop) & "|"
+                                strNewValues = strNewValues & arrValues(intLoop) & "|"
                             End If
                         Next
 
                         'get rid of extra delimitors
-                        If strADSPath.Length > 5 Then strADSPath = strADSPath.Remove(strADSPath.Length - 1)
-                        If strADSPath.Length = 0 Then strADSPath = Nothing
+                        If strNewValues.Length > 5 Then strNewValues = strNewValues.Remove(strNewValues.Length - 1)
+                        If strNewValues.Length = 0 Then strNewValues = Nothing
 
                         'dispose of search entry
                         objUserSearcher.Dispose()
                         'connect and make change
-                        DirEntry = New DirectoryEntry(strDomain, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
-                        DirEntry.Properties(CompADAttribute).Value = strADSPath
+                        DirEntry = New DirectoryEntry(strAccountPath, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
+                        DirEntry.Properties(CompADAttribute).Value = strNewValues
                         DirEntry.CommitChanges()
                         DirEntry.Dispose()
 
@@ -219,7 +219,7 @@ Module PopulatePrinters
     Public Function GetValue(ByVal strSearch As String, ByVal strReturning As String) As String
 
         Dim arrValues As String()
-        Dim arrValues2 As String
+        Dim strRecord As String
         Dim Start As Integer
         ' Returned unchanged when no record matches or the input fails to split.
         Dim Part As String = "Value Not Found"
@@ -234,12 +234,12 @@ Module PopulatePrinters
             If Not strReturning.EndsWith(":") Then strReturning = strReturning & ":"
 
             'loop through each record 
-            For Each arrValues2 In arrValues
+            For Each strRecord In arrValues
 
-                If arrValues2.Contains(strReturning) Then
+                If strRecord.Contains(strReturning) Then
                     'find the first :
-                    Start = InStr(1, arrValues2, ":", CompareMethod.Text)
-                    Part = arrValues2.Substring(Start)
+                    Start = InStr(1, strRecord, ":", CompareMethod.Text)
+                    Part = strRecord.Substring(Start)
                     Exit For
                 End If
             Next
@@ -258,7 +258,7 @@ Module PopulatePrinters
     Public Function WriteValue(ByVal ADSPATH As String, ByVal strHeading As String, ByVal strNewvalue As String) As Boolean
 
         Dim arrValues As String()
-        Dim arrValues2 As String
+        Dim strRecord As String
         Dim Start As Integer
 
         Dim part As String = "Value Not Found"
@@ -268,9 +268,9 @@ Module PopulatePrinters
         WriteValue = False
 
         Try
-            Dim strDomain As DirectoryEntry = New DirectoryEntry(ADSPATH, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
+            Dim deGroup As DirectoryEntry = New DirectoryEntry(ADSPATH, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
             'get the current value fromm ad
-            strValues = strDomain.Properties(GlobalVar.GroupProperty).Value & ""
+            strValues = deGroup.Properties(GlobalVar.GroupProperty).Value & ""
 
             'split the kvp set into an array
             arrValues = strValues.Split(GlobalVar.Delimiter)
@@ -279,19 +279,19 @@ Module PopulatePrinters
             If Not strHeading.EndsWith(":") Then strHeading = strHeading & ":"
 
             'loop through each singl kvp
-            For Each arrValues2 In arrValues
+            For Each strRecord In arrValues
                 'if we match the heading then replace the value
-                If arrValues2.Contains(strHeading) Then
-                    Start = InStr(1, arrValues2, ":", CompareMethod.Text)
-                    part = arrValues2.Substring(0, Start) & strNewvalue
+                If strRecord.Contains(strHeading) Then
+                    Start = InStr(1, strRecord, ":", CompareMethod.Text)
+                    part = strRecord.Substring(0, Start) & strNewvalue
                     part = part.Trim & GlobalVar.Delimiter
                     strReturn = strReturn & part
                     WriteValue = True
-                ElseIf arrValues2.Contains(":") Then
-                    If arrValues2.Contains(GlobalVar.Description & ":") Or arrValues2.Contains(GlobalVar.PrintShare & ":") Or
-                        arrValues2.Contains(GlobalVar.PrintServer & ":") Or arrValues2.Contains(GlobalVar.strDefaultPrinter & ":") Or
-                        arrValues2.Contains(GlobalVar.AutoConnect & ":") Or arrValues2.Contains(GlobalVar.DisabledPrinter & ":") Then
-                        strReturn = strReturn & arrValues2.Trim
+                ElseIf strRecord.Contains(":") Then
+                    If strRecord.Contains(GlobalVar.Description & ":") Or strRecord.Contains(GlobalVar.PrintShare & ":") Or
+                        strRecord.Contains(GlobalVar.PrintServer & ":") Or strRecord.Contains(GlobalVar.strDefaultPrinter & ":") Or
+                        strRecord.Contains(GlobalVar.AutoConnect & ":") Or strRecord.Contains(GlobalVar.DisabledPrinter & ":") Then
+                        strReturn = strReturn & strRecord.Trim
                         strReturn = strReturn & GlobalVar.Delimiter
                     End If
                 End If
@@ -302,9 +302,9 @@ Module PopulatePrinters
                 'doesnt exist so add it
                 strReturn = strReturn & strHeading & strNewvalue & GlobalVar.Delimiter
             End If
-            strDomain.Properties(GlobalVar.GroupProperty).Value = strReturn
-            strDomain.CommitChanges()
-            strDomain.Dispose()
+            deGroup.Properties(GlobalVar.GroupProperty).Value = strReturn
+            deGroup.CommitChanges()
+            deGroup.Dispose()
 
             Return True
         Catch ex As Exception
@@ -362,13 +362,10 @@ Module PopulatePrinters
     Public Function WriteToEventLog(ByVal Entry As String,
       ByVal EvntType As EventLogEntryType) As Boolean
 
-        Dim OC As String = "Printer Connection Manager"
-        Dim OE As System.Diagnostics.EventLogEntryType = EvntType
-        Dim [OF] As String = "Application"
-        Dim EL As System.Diagnostics.EventLog = New System.Diagnostics.EventLog
+        Dim objEventLog As System.Diagnostics.EventLog = New System.Diagnostics.EventLog
         Try
-            EL.Source = "Printer Connection Manager"
-            EL.WriteEntry(Entry, OE)
+            objEventLog.Source = "Printer Connection Manager"
+            objEventLog.WriteEntry(Entry, EvntType)
             WriteToEventLog = True
         Catch ex As Exception
             WriteToEventLog = False
@@ -529,44 +526,43 @@ Module PopulatePrinters
         Dim DirEntry2 As DirectoryEntry
         Dim DirEntry As DirectoryEntry
         Dim intLoop As Integer
-        Dim strDomain As String
+        Dim strAccountPath As String
 
-        Dim Values2 As String = ""
-        Dim strADSPath As String = ""
-        Dim SamComputer As String = ""
+        Dim strValues As String = ""
+        Dim strNewValues As String = ""
+        Dim strFilter As String = ""
         If User Then
             Try
-                Dim userADAtribute As String
+                Dim userADAttribute As String
                 Dim userDomain As String
                 'get the user printers attribute
-                userADAtribute = GlobalVar.PGProperties.UserADAttribute
+                userADAttribute = GlobalVar.PGProperties.UserADAttribute
                 'get the users domain
                 userDomain = GetUserDomain(Environment.UserName)
                 'Make sure there was an attribute and domain returned
-                If userADAtribute <> "" And userDomain.Length > 0 Then
+                If userADAttribute <> "" And userDomain.Length > 0 Then
                     'connect to this domain
                     DirEntry2 = New DirectoryEntry("LDAP://" & userDomain)
-                    SamComputer = "(SAMAccountName=" & Environment.UserName & ")"
+                    strFilter = "(SAMAccountName=" & Environment.UserName & ")"
                     'get the properties from the user account
-                    Dim strFilter As String = SamComputer
                     Dim objUserSearcher As New DirectorySearcher(DirEntry2, strFilter)
                     'we only need the one attribute
 
-                    objUserSearcher.PropertiesToLoad.Add(userADAtribute)
+                    objUserSearcher.PropertiesToLoad.Add(userADAttribute)
                     'Only the first match
-                    Dim objUnderSearchResult As SearchResult = objUserSearcher.FindOne()
+                    Dim objSearchResult As SearchResult = objUserSearcher.FindOne()
                     ' If no account matches, FindOne returns Nothing, and this line throws into
                     ' the Catch instead of reaching the IsNothing check.
-                    Values2 = objUnderSearchResult.GetDirectoryEntry.Properties(userADAtribute).Value
+                    strValues = objSearchResult.GetDirectoryEntry.Properties(userADAttribute).Value
 
                     'if there is no user match then results will be empty
-                    If Not IsNothing(Values2) Then
+                    If Not IsNothing(strValues) Then
 
                         'path to the user account
-                        strDomain = objUnderSearchResult.GetDirectoryEntry.Path
+                        strAccountPath = objSearchResult.GetDirectoryEntry.Path
 
                         'split the value into the array
-                        Dim arrValues As String() = Values2.Split("|")
+                        Dim arrValues As String() = strValues.Split("|")
 
                         'loop through and mark this one as the default
                         For intLoop = 0 To UBound(arrValues)
@@ -574,22 +570,22 @@ Module PopulatePrinters
                             ' lowercased, so the previous uppercase default loses its mark and
                             ' only this GUID stays uppercase.
                             If arrValues(intLoop) <> strGuid Then
-                                strADSPath = strADSPath & arrValues(intLoop).ToLower() & "|"
+                                strNewValues = strNewValues & arrValues(intLoop).ToLower() & "|"
                             Else
-                                strADSPath = strADSPath & strGuid.ToUpper() & "|"
+                                strNewValues = strNewValues & strGuid.ToUpper() & "|"
                             End If
                         Next
 
                         'get rid of extra delimitors
-                        If strADSPath.Length > 2 Then strADSPath = strADSPath.Remove(strADSPath.Length - 1)
-                        If strADSPath.Length = 0 Then strADSPath = Nothing
+                        If strNewValues.Length > 2 Then strNewValues = strNewValues.Remove(strNewValues.Length - 1)
+                        If strNewValues.Length = 0 Then strNewValues = Nothing
 
                         'dispose of search entry
                         objUserSearcher.Dispose()
 
                         'connect and make change
-                        DirEntry = New DirectoryEntry(strDomain, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
-                        DirEntry.Properties(userADAtribute).Value = strADSPath
+                        DirEntry = New DirectoryEntry(strAccountPath, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
+                        DirEntry.Properties(userADAttribute).Value = strNewValues
                         DirEntry.CommitChanges()
                         DirEntry.Dispose()
 
@@ -610,7 +606,7 @@ Module PopulatePrinters
         'get computer Printers
         If Not User Then
             Try
-                strADSPath = ""
+                strNewValues = ""
                 Dim CompADAttribute As String
                 Dim compDomain As String
 
@@ -624,24 +620,24 @@ Module PopulatePrinters
                     'connect to this domain
                     DirEntry2 = New DirectoryEntry("LDAP://" & compDomain)
                     'get just the computer name
-                    SamComputer = "(SAMAccountName=" & Environment.MachineName & "$)"
+                    strFilter = "(SAMAccountName=" & Environment.MachineName & "$)"
 
                     'get the properties from the computer account
-                    Dim objUserSearcher As New DirectorySearcher(DirEntry2, SamComputer)
+                    Dim objUserSearcher As New DirectorySearcher(DirEntry2, strFilter)
                     'we only need the one attribute
 
                     objUserSearcher.PropertiesToLoad.Add(CompADAttribute)
                     'Only the first match
-                    Dim objUnderSearchResult As SearchResult = objUserSearcher.FindOne()
-                    Values2 = objUnderSearchResult.GetDirectoryEntry.Properties(CompADAttribute).Value
+                    Dim objSearchResult As SearchResult = objUserSearcher.FindOne()
+                    strValues = objSearchResult.GetDirectoryEntry.Properties(CompADAttribute).Value
                     'if there is no match then results will be empty
-                    If Not IsNothing(Values2) Then
+                    If Not IsNothing(strValues) Then
 
                         'path to the computer account
-                        strDomain = objUnderSearchResult.GetDirectoryEntry.Path
+                        strAccountPath = objSearchResult.GetDirectoryEntry.Path
 
                         'split the value into the array
-                        Dim arrValues As String() = Values2.Split("|")
+                        Dim arrValues As String() = strValues.Split("|")
 
                         'loop through and mark this one as the default
                         For intLoop = 0 To UBound(arrValues)
@@ -649,22 +645,22 @@ Module PopulatePrinters
                             ' others are forced to lowercase. strGuid must be passed in the case
                             ' it is stored in, or nothing gets marked.
                             If arrValues(intLoop) <> strGuid Then
-                                strADSPath = strADSPath & arrValues(intLoop).ToLower() & "|"
+                                strNewValues = strNewValues & arrValues(intLoop).ToLower() & "|"
                             Else
-                                strADSPath = strADSPath & strGuid.ToUpper() & "|"
+                                strNewValues = strNewValues & strGuid.ToUpper() & "|"
                             End If
                         Next
 
                         'get rid of extra delimitors
-                        If strADSPath.Length > 5 Then strADSPath = strADSPath.Remove(strADSPath.Length - 1)
-                        If strADSPath.Length = 0 Then strADSPath = Nothing
+                        If strNewValues.Length > 5 Then strNewValues = strNewValues.Remove(strNewValues.Length - 1)
+                        If strNewValues.Length = 0 Then strNewValues = Nothing
 
                         objUserSearcher.Dispose()
 
                         'connect and make change
 
-                        DirEntry = New DirectoryEntry(strDomain, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
-                        DirEntry.Properties(CompADAttribute).Value = strADSPath
+                        DirEntry = New DirectoryEntry(strAccountPath, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
+                        DirEntry.Properties(CompADAttribute).Value = strNewValues
                         DirEntry.CommitChanges()
                         DirEntry.Dispose()
 
@@ -737,21 +733,21 @@ Module PopulatePrinters
                 'connect to this domain
                 Dim DirEntry As New DirectoryEntry("LDAP://" & strComputerDomain)
                 'get just the computer name
-                Dim sAMAccountName As String = "(SAMAccountName=" & EscapeLdapFilterValue(Computer) & "$)"
+                Dim strAccountFilter As String = "(SAMAccountName=" & EscapeLdapFilterValue(Computer) & "$)"
 
                 'get the properties from the computer account
-                Dim objUserSearcher As New DirectorySearcher(DirEntry, sAMAccountName)
+                Dim objUserSearcher As New DirectorySearcher(DirEntry, strAccountFilter)
                 'we only need the two attributes
 
                 If Not ComputerLoc.Length = 0 Then objUserSearcher.PropertiesToLoad.Add(ComputerLoc)
                 objUserSearcher.PropertiesToLoad.Add(ComputerAttrib)
                 'Only the first match
-                Dim objUnderSearchResult As SearchResult = objUserSearcher.FindOne()
+                Dim objSearchResult As SearchResult = objUserSearcher.FindOne()
                 'if there is no match then results will be empty
-                If Not IsNothing(objUnderSearchResult) Then
+                If Not IsNothing(objSearchResult) Then
                     'get the value in the attribute
-                    strvalues = objUnderSearchResult.GetDirectoryEntry.Properties(ComputerAttrib).Value
-                    If Not ComputerLoc.Length = 0 Then strLocation = objUnderSearchResult.GetDirectoryEntry.Properties(ComputerLoc).Value
+                    strvalues = objSearchResult.GetDirectoryEntry.Properties(ComputerAttrib).Value
+                    If Not ComputerLoc.Length = 0 Then strLocation = objSearchResult.GetDirectoryEntry.Properties(ComputerLoc).Value
                     objUserSearcher.Dispose()
                     DirEntry.Dispose()
 
@@ -761,7 +757,6 @@ Module PopulatePrinters
 
                         'loop through the array pulling out the keys 
                         For Each Curritem As String In arrValues
-                            Dim up As Boolean = False
                             Dim ThisGUID As Guid = New Guid(Curritem)
                             Dim b As Byte() = ThisGUID.ToByteArray
                             'check if this is a default Printer
@@ -892,7 +887,7 @@ Module PopulatePrinters
         Dim arrValues As String()
 
 
-        Dim ZeArrValues As String
+        Dim strPart As String
 
         Try
 
@@ -914,9 +909,9 @@ Module PopulatePrinters
                 ' such as "Floor2/Room1".
                 Array.Reverse(arrValues)
                 'split the kvp's up
-                For Each ZeArrValues In arrValues
+                For Each strPart In arrValues
                     ' Substring(3) strips the "OU=" prefix from each part.
-                    LocationBack = LocationBack & ZeArrValues.Substring(3) & "/"
+                    LocationBack = LocationBack & strPart.Substring(3) & "/"
                 Next
                 Return LocationBack.Trim("/")
             Else
@@ -939,11 +934,7 @@ Module PopulatePrinters
         Dim objItem As ListViewItem
 
         Dim strValues As String = ""
-        Dim strFriendly As String
         FoundValue = False
-        strFriendly = ""
-        Dim MyCheck As Short
-        MyCheck = 0
         Dim sUserAttribute As String
         Dim strUserDomain As String
         Try
@@ -957,19 +948,19 @@ Module PopulatePrinters
                 strUser = GetUserName(strUser)
                 'connect to this domain
                 Dim DirEntry = New DirectoryEntry("LDAP://" & strUserDomain, GlobalVar.PGProperties.ClientAccount, GlobalVar.PasswordText)
-                Dim sAMAccountName As String = "(SAMAccountName=" & EscapeLdapFilterValue(strUser) & ")"
+                Dim strAccountFilter As String = "(SAMAccountName=" & EscapeLdapFilterValue(strUser) & ")"
 
                 'get the properties from the user account
-                Dim objUserSearcher As New DirectorySearcher(DirEntry, sAMAccountName)
+                Dim objUserSearcher As New DirectorySearcher(DirEntry, strAccountFilter)
                 'we only need the one attribute
 
                 objUserSearcher.PropertiesToLoad.Add(sUserAttribute)
                 'Only the first match
-                Dim objUnderSearchResult As SearchResult = objUserSearcher.FindOne()
+                Dim objSearchResult As SearchResult = objUserSearcher.FindOne()
                 'if there is no user match then results will be empty
-                If Not IsNothing(objUnderSearchResult) Then
+                If Not IsNothing(objSearchResult) Then
                     'get the value in the attribute
-                    strValues = objUnderSearchResult.GetDirectoryEntry.Properties(sUserAttribute).Value
+                    strValues = objSearchResult.GetDirectoryEntry.Properties(sUserAttribute).Value
 
                     'dispose of service connection
                     objUserSearcher.Dispose()
@@ -981,7 +972,6 @@ Module PopulatePrinters
 
                         'loop through the array pulling out the keys 
                         For Each Curritem As String In arrValues
-                            Dim up As Boolean = False
                             Dim ThisGUID As Guid = New Guid(Curritem)
                             Dim b As Byte() = ThisGUID.ToByteArray
 
@@ -1060,17 +1050,17 @@ Module PopulatePrinters
                 'connect to this domain
                 Dim DirEntry = New DirectoryEntry("LDAP://" & strComputerDomain, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
                 'get just the computer name
-                Dim sAMAccountName As String = "(SAMAccountName=" & EscapeLdapFilterValue(strComputer) & "$)"
+                Dim strAccountFilter As String = "(SAMAccountName=" & EscapeLdapFilterValue(strComputer) & "$)"
 
                 'get the properties from the computer account
-                objUserSearcher = New DirectorySearcher(DirEntry, sAMAccountName)
+                objUserSearcher = New DirectorySearcher(DirEntry, strAccountFilter)
                 'Only the first match
-                Dim objUnderSearchResult As SearchResult = objUserSearcher.FindOne()
+                Dim objSearchResult As SearchResult = objUserSearcher.FindOne()
                 'if there is no match then results will be empty
-                If Not IsNothing(objUnderSearchResult) Then
+                If Not IsNothing(objSearchResult) Then
                     ' Clear followed by CommitChanges removes the attribute values from the
                     ' account.
-                    Dim uEntry As DirectoryEntry = objUnderSearchResult.GetDirectoryEntry
+                    Dim uEntry As DirectoryEntry = objSearchResult.GetDirectoryEntry
                     ' LocationOnly clears only the location attribute and leaves the printer list
                     ' in place.
                     If LocationOnly Then
@@ -1123,17 +1113,17 @@ Module PopulatePrinters
                 'connect to this domain
                 Dim DirEntry = New DirectoryEntry("LDAP://" & UserDomain, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
                 'get just the login name
-                Dim sAMAccountName As String = "(SAMAccountName=" & EscapeLdapFilterValue(strUser) & ")"
+                Dim strAccountFilter As String = "(SAMAccountName=" & EscapeLdapFilterValue(strUser) & ")"
                 'Connect to the the users Domain
-                Dim objUserSearcher2 As DirectorySearcher = New DirectorySearcher(DirEntry, sAMAccountName)
+                Dim objUserSearcher2 As DirectorySearcher = New DirectorySearcher(DirEntry, strAccountFilter)
 
                 objUserSearcher2.PropertiesToLoad.Add(UserAttrib)
                 'Only the first match
-                Dim objUnderSearchResult As SearchResult = objUserSearcher2.FindOne()
+                Dim objSearchResult As SearchResult = objUserSearcher2.FindOne()
 
                 'if there is no user match then results will be empty
-                If Not IsNothing(objUnderSearchResult) Then
-                    Dim uEntry As DirectoryEntry = objUnderSearchResult.GetDirectoryEntry
+                If Not IsNothing(objSearchResult) Then
+                    Dim uEntry As DirectoryEntry = objSearchResult.GetDirectoryEntry
                     ' Clears the whole printer list for the user. Nothing is kept.
                     uEntry.Properties(UserAttrib).Clear()
                     uEntry.CommitChanges()
@@ -1188,9 +1178,9 @@ Module PopulatePrinters
             Dim QueryString As String = "(&(objectCategory=computer)(" & sComputerAttribute & "=*" & Curritem & "*))"
 
             Dim objUserSearcher As New DirectorySearcher(DirEntry, QueryString)
-            Dim objUnderSearchResult As SearchResult = objUserSearcher.FindOne()
+            Dim objSearchResult As SearchResult = objUserSearcher.FindOne()
             'if there is no computer match then results will be empty
-            If IsNothing(objUnderSearchResult) Then
+            If IsNothing(objSearchResult) Then
                 'no computer is using this so check the users
                 objUserSearcher.Dispose()
                 DirEntry.Dispose()
@@ -1249,14 +1239,14 @@ Module PopulatePrinters
     ''' <param name="User"></param>
     ''' <returns></returns>
     Public Function GetUserDomain(Optional ByVal User As String = "") As String
-        Dim sTemp As Integer = 0
+        Dim iPos As Integer = 0
         Dim sDomain As String = GlobalVar.PGProperties.UserDomain
         'if Domain not set then use the default domain
         If sDomain = "" Then sDomain = Environment.UserDomainName
         ' IndexOf throws on Nothing, so callers pass "" for "no user".
-        sTemp = User.IndexOf("\")
+        iPos = User.IndexOf("\")
         'split the domain out from user name
-        If Not sTemp = -1 Then sDomain = User.Substring(0, sTemp)
+        If Not iPos = -1 Then sDomain = User.Substring(0, iPos)
         Return sDomain
     End Function
     ''' <summary>
@@ -1265,10 +1255,10 @@ Module PopulatePrinters
     ''' <param name="strUser"></param>
     ''' <returns></returns>
     Public Function GetUserName(ByVal strUser As String) As String
-        Dim sTemp As Integer = 0
+        Dim iPos As Integer = 0
         Try
-            sTemp = strUser.IndexOf("\")
-            If Not sTemp = -1 Then strUser = strUser.Substring(sTemp + 1, strUser.Length - sTemp - 1)
+            iPos = strUser.IndexOf("\")
+            If Not iPos = -1 Then strUser = strUser.Substring(iPos + 1, strUser.Length - iPos - 1)
 
             Return strUser.Trim
         Catch ex As Exception
@@ -1298,9 +1288,9 @@ Module PopulatePrinters
             Dim QueryString As String = "(&(objectCategory=computer)(" & sComputerLocationAttribute & "=*" & Curritem & "*))"
 
             Dim objUserSearcher As New DirectorySearcher(DirEntry, QueryString)
-            Dim objUnderSearchResult As SearchResult = objUserSearcher.FindOne()
+            Dim objSearchResult As SearchResult = objUserSearcher.FindOne()
             'if there is no computer match then results will be empty
-            If IsNothing(objUnderSearchResult) Then
+            If IsNothing(objSearchResult) Then
                 objUserSearcher.Dispose()
                 DirEntry.Dispose()
                 ' Exit Function returns the default False, meaning no computer uses this location.
@@ -1328,9 +1318,9 @@ Module PopulatePrinters
         Dim intLoop As Integer
         Dim Values As String = ""
         Dim strvalues As String = ""
-        Dim strADSPath As String = ""
+        Dim strNewValues As String = ""
         Dim Found As Boolean = False
-        Dim sAMAccountName As String = ""
+        Dim strAccountPath As String = ""
         ' Only the exact texts "User" and "Computer" do anything. Any other selection returns
         ' False.
         Select Case FrmMain.ComboBox1.Text
@@ -1340,34 +1330,34 @@ Module PopulatePrinters
                 Try
                     Dim sUserAttribute As String
                     Dim sUserDomain As String
-                    Dim SAMAcountComp As String
-                    Dim SAMAcountUser As String
+                    Dim strFilter As String
+                    Dim strUserName As String
                     sUserAttribute = GlobalVar.PGProperties.UserADAttribute
 
                     sUserDomain = GetUserDomain(FrmMain.txtSearchName.Text)
-                    SAMAcountUser = GetUserName(FrmMain.txtSearchName.Text)
+                    strUserName = GetUserName(FrmMain.txtSearchName.Text)
                     'Make sure there was an attribute and domain returned
                     If sUserAttribute <> "" And sUserDomain.Length > 0 Then
                         'connect to this domain
                         DirEntry2 = New DirectoryEntry("LDAP://" & sUserDomain, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
-                        SAMAcountComp = "(SAMAccountName=" & EscapeLdapFilterValue(SAMAcountUser) & ")"
+                        strFilter = "(SAMAccountName=" & EscapeLdapFilterValue(strUserName) & ")"
                         'get the properties from the user account
-                        Dim objUserSearcher As New DirectorySearcher(DirEntry2, SAMAcountComp)
+                        Dim objUserSearcher As New DirectorySearcher(DirEntry2, strFilter)
                         'we only need the one attribute
                         objUserSearcher.PropertiesToLoad.Add("")
                         objUserSearcher.PropertiesToLoad.Add(sUserAttribute)
                         'Only the first match
-                        Dim objUnderSearchResult As SearchResult = objUserSearcher.FindOne()
+                        Dim objSearchResult As SearchResult = objUserSearcher.FindOne()
 
 
                         ' FindOne returns Nothing when no account matches. The dereference then
                         ' throws and lands in the Catch, which reports the error.
-                        strvalues = objUnderSearchResult.GetDirectoryEntry.Properties(sUserAttribute).Value
+                        strvalues = objSearchResult.GetDirectoryEntry.Properties(sUserAttribute).Value
 
                         'if there is no user match then results will be empty
                         If Not IsNothing(strvalues) Then
                             'path to the user account
-                            sAMAccountName = objUnderSearchResult.GetDirectoryEntry.Path
+                            strAccountPath = objSearchResult.GetDirectoryEntry.Path
 
                             'split the value into the array
                             Dim arrValues As String() = strvalues.Split("|")
@@ -1377,22 +1367,22 @@ Module PopulatePrinters
                                 ' Uppercase marks the default and every other entry is lowercased,
                                 ' so at most one default remains after the write.
                                 If arrValues(intLoop) <> strGuid Then
-                                    strADSPath = strADSPath & arrValues(intLoop).ToLower() & "|"
+                                    strNewValues = strNewValues & arrValues(intLoop).ToLower() & "|"
                                 Else
                                     'simple add our printer into the array same as set but add to value as default
-                                    strADSPath = strADSPath & strGuid.ToUpper() & "|"
+                                    strNewValues = strNewValues & strGuid.ToUpper() & "|"
                                 End If
                                 Found = True
                             Next
 
                             'get rid of extra delimitors
-                            If strADSPath.Length > 2 Then strADSPath = strADSPath.Remove(strADSPath.Length - 1)
-                            If strADSPath.Length = 0 Then strADSPath = Nothing
+                            If strNewValues.Length > 2 Then strNewValues = strNewValues.Remove(strNewValues.Length - 1)
+                            If strNewValues.Length = 0 Then strNewValues = Nothing
                             objUserSearcher.Dispose()
                             'connect and make change
-                            DirEntry = New DirectoryEntry(sAMAccountName, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
+                            DirEntry = New DirectoryEntry(strAccountPath, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
 
-                            DirEntry.Properties(sUserAttribute).Value = strADSPath
+                            DirEntry.Properties(sUserAttribute).Value = strNewValues
                             DirEntry.CommitChanges()
                             DirEntry.Dispose()
 
@@ -1413,7 +1403,7 @@ Module PopulatePrinters
                 'get computer Printers
 
                 Try
-                    strADSPath = ""
+                    strNewValues = ""
                     Dim sComputerAttribute As String
                     Dim sComputerDomain As String
                     'get the computer attribute
@@ -1426,21 +1416,21 @@ Module PopulatePrinters
                         'connect to this domain
                         DirEntry2 = New DirectoryEntry("LDAP://" & sComputerDomain, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
                         'get just the computer name
-                        Dim SAMAcount As String = "(SAMAccountName=" & EscapeLdapFilterValue(FrmMain.txtSearchName.Text) & "$)"
+                        Dim strFilter As String = "(SAMAccountName=" & EscapeLdapFilterValue(FrmMain.txtSearchName.Text) & "$)"
 
                         'get the properties from the computer account
-                        Dim objUserSearcher As New DirectorySearcher(DirEntry2, SAMAcount)
+                        Dim objUserSearcher As New DirectorySearcher(DirEntry2, strFilter)
                         'we only need the one attribute
 
                         objUserSearcher.PropertiesToLoad.Add(sComputerAttribute)
                         'Only the first match
-                        Dim objUnderSearchResult As SearchResult = objUserSearcher.FindOne()
-                        Values = objUnderSearchResult.GetDirectoryEntry.Properties(sComputerAttribute).Value
+                        Dim objSearchResult As SearchResult = objUserSearcher.FindOne()
+                        Values = objSearchResult.GetDirectoryEntry.Properties(sComputerAttribute).Value
                         'if there is no match then results will be empty
                         If Not IsNothing(Values) Then
 
 
-                            sAMAccountName = objUnderSearchResult.GetDirectoryEntry.Path
+                            strAccountPath = objSearchResult.GetDirectoryEntry.Path
 
                             'split the value into the array
                             Dim arrValues As String() = Values.Split("|")
@@ -1448,19 +1438,19 @@ Module PopulatePrinters
                             'loop through and mark this value as the default
                             For intLoop = 0 To UBound(arrValues)
                                 If arrValues(intLoop) <> strGuid Then
-                                    strADSPath = strADSPath & arrValues(intLoop).ToLower() & "|"
+                                    strNewValues = strNewValues & arrValues(intLoop).ToLower() & "|"
                                 Else
-                                    strADSPath = strADSPath & strGuid.ToUpper() & "|"
+                                    strNewValues = strNewValues & strGuid.ToUpper() & "|"
                                 End If
                             Next
 
                             'get rid of extra delimitors
-                            If strADSPath.Length > 5 Then strADSPath = strADSPath.Remove(strADSPath.Length - 1)
-                            If strADSPath.Length = 0 Then strADSPath = Nothing
+                            If strNewValues.Length > 5 Then strNewValues = strNewValues.Remove(strNewValues.Length - 1)
+                            If strNewValues.Length = 0 Then strNewValues = Nothing
                             objUserSearcher.Dispose()
                             'connect and make change
-                            DirEntry = New DirectoryEntry(sAMAccountName, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
-                            DirEntry.Properties(sComputerAttribute).Value = strADSPath
+                            DirEntry = New DirectoryEntry(strAccountPath, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
+                            DirEntry.Properties(sComputerAttribute).Value = strNewValues
                             DirEntry.CommitChanges()
                             DirEntry.Dispose()
                             objUserSearcher.Dispose()
@@ -1500,13 +1490,12 @@ Module PopulatePrinters
 
             Dim DirEntry = New DirectoryEntry("LDAP://" & sDomain)
             Dim sUserAttribute As String = GlobalVar.PGProperties.UserADAttribute
-            Dim sComputerAttribute As String = GlobalVar.PGProperties.ComputerLocationAttribute
             Dim QueryString As String = "(&(objectCategory=person)(objectClass=user)(" & sUserAttribute & "=*" & strvalue & "*))"
 
             Dim objUserSearcher As New DirectorySearcher(DirEntry, QueryString)
-            Dim objUnderSearchResult As SearchResult = objUserSearcher.FindOne()
+            Dim objSearchResult As SearchResult = objUserSearcher.FindOne()
             'if there is no user match then results will be empty
-            If IsNothing(objUnderSearchResult) Then
+            If IsNothing(objSearchResult) Then
                 'no user is using this so delete it
                 objUserSearcher.Dispose()
                 DirEntry.Dispose()
