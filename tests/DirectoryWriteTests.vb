@@ -57,7 +57,7 @@ Public Class DirectoryWriteTests
                              Using form As Form = StartManager()
                                  Check(form, "lbUserPrinters", "Paris 1")
                                  Check(form, "lbCompPrinters", "London Main")
-                                 Click(form, "btnDisconnect_Click_1")
+                                 Click(form, "btnDisconnect_Click")
                                  Assert.Equal({"London Main [Printer]"}, Items(form, "lbUserPrinters"))
                                  Assert.Empty(Items(form, "lbCompPrinters"))
                              End Using

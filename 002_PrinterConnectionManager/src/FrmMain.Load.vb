@@ -11,7 +11,7 @@ Imports System.Text.RegularExpressions
 Partial Public Class FrmMain
     Inherits System.Windows.Forms.Form
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FrmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim RootNode As String = ""
         Dim code As Integer = 0
@@ -232,9 +232,6 @@ Partial Public Class FrmMain
                     ChildNode = treenode.Nodes.Add(sr.GetDirectoryEntry().Path.ToString(), strOU, "OU", "OU")
 
 
-                    Dim strOU2 As String
-                    strOU2 = sr.GetDirectoryEntry().Path.ToString()
-
                     ChildNode.Nodes.Add("Dummy")
                 Next
 
@@ -308,10 +305,10 @@ Partial Public Class FrmMain
 
         'Load the Property Grid for settings
         PropertyGrid1.SelectedObject = GlobalVar.PGProperties
-        GlobalVar.UserAttributeAccessAcount = GlobalVar.AccountAccess.UseClientAccount
+        GlobalVar.UserAttributeAccessAccount = GlobalVar.AccountAccess.UseClientAccount
         'check type of account to use to access the user property.
         Try
-            GlobalVar.UserAttributeAccessAcount = CInt(Read_XML_Value(strXMLFile, "Settings/Admin", "AccounttoAccessUserAttribute", "2"))
+            GlobalVar.UserAttributeAccessAccount = CInt(Read_XML_Value(strXMLFile, "Settings/Admin", "AccounttoAccessUserAttribute", "2"))
         Catch
         End Try
 
@@ -332,7 +329,6 @@ Partial Public Class FrmMain
             Dim PrinterGroups As String()
             Dim PrinterGroup As String
             Dim bDefault As Boolean
-            Dim bFound As Boolean
             Dim sDisabled As String
             Dim PrinterName As String
 
@@ -375,7 +371,6 @@ Partial Public Class FrmMain
                         'Now Search for the printer group object each time getting the ADsPath
                         For Each PrinterGroup In PrinterGroups
 
-                            bFound = False
                             sDisabled = "False"
 
                             'VALIDATE THE GUID ON THE GROUP, IF INVALID ABORT CONVERT
@@ -473,9 +468,9 @@ Partial Public Class FrmMain
         Try
 
 
-            Dim UserProperty As String
-            Dim UserAttribute As String
-            Dim UserLocation As String
+            Dim ComputerProperty As String
+            Dim ComputerAttribute As String
+            Dim LocationAttribute As String
             Dim DomainLDAP As String
             Dim objRoot As DirectoryEntry
             Dim strFilter As String
@@ -484,7 +479,6 @@ Partial Public Class FrmMain
             Dim PrinterGroups As String()
             Dim PrinterGroup As String
             Dim bDefault As Boolean
-            Dim bFound As Boolean
             Dim sDisabled As String
             Dim PrinterName As String
 
@@ -495,19 +489,19 @@ Partial Public Class FrmMain
 
             'For each prneter found check the location of the printer and check if it exists in the current
             'If it does then add it to the user lookup list 
-            UserAttribute = GlobalVar.PGProperties.ComputerADAttribute
-            UserLocation = GlobalVar.PGProperties.ComputerLocationAttribute
+            ComputerAttribute = GlobalVar.PGProperties.ComputerADAttribute
+            LocationAttribute = GlobalVar.PGProperties.ComputerLocationAttribute
             DomainLDAP = GetComputerDomain()
 
             'Check a property is set
-            If UserAttribute <> "" And DomainLDAP.Length <> 0 Then
+            If ComputerAttribute <> "" And DomainLDAP.Length <> 0 Then
 
                 'Set Up and instance of the directory entry 
                 objRoot = New DirectoryEntry("LDAP://" & DomainLDAP)
                 strFilter = "(SAMAccountName=" & System.Environment.MachineName & "$)"
                 objSearcher = New DirectorySearcher(objRoot, strFilter)
-                If UserLocation.Length <> 0 Then objSearcher.PropertiesToLoad.Add(UserLocation)
-                objSearcher.PropertiesToLoad.Add(UserAttribute)
+                If LocationAttribute.Length <> 0 Then objSearcher.PropertiesToLoad.Add(LocationAttribute)
+                objSearcher.PropertiesToLoad.Add(ComputerAttribute)
                 objResults = objSearcher.FindOne()
 
                 'If result is nothing then exit sub
@@ -515,10 +509,10 @@ Partial Public Class FrmMain
 
                     'Get the peroperty attribute (uid)
 
-                    UserProperty = CStr(objResults.GetDirectoryEntry.Properties.Item(UserAttribute).Value)
+                    ComputerProperty = CStr(objResults.GetDirectoryEntry.Properties.Item(ComputerAttribute).Value)
 
-                    If UserLocation.Length <> 0 Then
-                        strLocation = CStr(objResults.GetDirectoryEntry.Properties.Item(UserLocation).Value)
+                    If LocationAttribute.Length <> 0 Then
+                        strLocation = CStr(objResults.GetDirectoryEntry.Properties.Item(LocationAttribute).Value)
 
                     End If
 
@@ -526,14 +520,13 @@ Partial Public Class FrmMain
                     objSearcher.Dispose()
 
                     'Dispose the root if it is not being used 
-                    If Not IsNothing(UserProperty) Then
+                    If Not IsNothing(ComputerProperty) Then
 
-                        PrinterGroups = Split(UserProperty, "|", , vbBinaryCompare)
+                        PrinterGroups = Split(ComputerProperty, "|", , vbBinaryCompare)
 
                         'Now Search for the printer group object each time getting the ADsPath
                         For Each PrinterGroup In PrinterGroups
 
-                            bFound = False
                             sDisabled = "False"
 
                             'VALIDATE THE GUID ON THE GROUP, IF INVALID ABORT CONVERT
@@ -662,7 +655,6 @@ Partial Public Class FrmMain
                         strLocationADSPath = objResult.GetDirectoryEntry.Path
 
                         'Add tooltip showing full path 
-                        Dim tooltip1 As New ToolTip()
                         StatusStrip1.ShowItemToolTips = True
                         StatusLabel1.ToolTipText = GetLocationFullPath(strLocationADSPath)
 
@@ -737,22 +729,22 @@ Partial Public Class FrmMain
 
     End Sub
 
-    Private Sub btnDisconnect_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDisconnect.Click
+    Private Sub btnDisconnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDisconnect.Click
         'Logic for removing user printer assignment
 
         Try
 
             Cursor = Cursors.WaitCursor
 
-            Dim strVal As Boolean
+            Dim bResult As Boolean
             Dim item As ListViewItem
 
 
             For Each item In lbUserPrinters.CheckedItems
                 ' remove item from the user (3rd argument is false for correct attribute)
-                strVal = RemoveAttrib(item.SubItems(1).Text, System.Environment.UserName, False)
+                bResult = RemoveAttrib(item.SubItems(1).Text, System.Environment.UserName, False)
 
-                If strVal = True Then
+                If bResult = True Then
                     lbUserPrinters.Items.Remove(item)
                 End If
             Next
@@ -760,9 +752,9 @@ Partial Public Class FrmMain
 
             For Each item In lbCompPrinters.CheckedItems
                 ' remove item from the computer (3rd argument is true for correct attribute)
-                strVal = RemoveAttrib(item.SubItems(1).Text, System.Environment.MachineName, True)
+                bResult = RemoveAttrib(item.SubItems(1).Text, System.Environment.MachineName, True)
 
-                If strVal = True Then
+                If bResult = True Then
                     lbCompPrinters.Items.Remove(item)
                 End If
             Next
