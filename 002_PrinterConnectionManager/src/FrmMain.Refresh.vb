@@ -16,7 +16,6 @@ Partial Public Class FrmMain
         Select Case strField
             Case EncryptItem.Password
                 Try
-                    Dim strPassword As String = strValue
                     Dim PassPhrase As String = "PASSPHRASE_PLACEHOLDER"
                     Dim SaltValue As String = "SALT_PLACEHOLDER"
                     Dim HashAlgorithm As String = "SHA1"
@@ -24,7 +23,7 @@ Partial Public Class FrmMain
                     Dim InitVector As String = "INIT_VECTOR_16CH" ' must be 16 bytes
                     Dim KeySize As Integer = 256
 
-                    Results = RijndaelSimple.Encrypt(strPassword, _
+                    Results = RijndaelSimple.Encrypt(strValue, _
                                                                                 PassPhrase, _
                                                                                 SaltValue, _
                                                                                 HashAlgorithm, _
@@ -36,7 +35,6 @@ Partial Public Class FrmMain
                 End Try
             Case EncryptItem.AdminGroup
                 Try
-                    Dim strPassword As String = strValue
                     Dim PassPhrase As String = "PASSPHRASE_PLACEHOLDER"
                     Dim SaltValue As String = "SALT_PLACEHOLDER"
                     Dim HashAlgorithm As String = "SHA1"
@@ -44,7 +42,7 @@ Partial Public Class FrmMain
                     Dim InitVector As String = "INIT_VECTOR_16CH" ' must be 16 bytes
                     Dim KeySize As Integer = 256
 
-                    Results = RijndaelSimple.Encrypt(strPassword, _
+                    Results = RijndaelSimple.Encrypt(strValue, _
                                                                                 PassPhrase, _
                                                                                 SaltValue, _
                                                                                 HashAlgorithm, _
@@ -56,7 +54,6 @@ Partial Public Class FrmMain
                 End Try
             Case EncryptItem.ServiceDeskGroup
                 Try
-                    Dim strPassword As String = strValue
                     Dim PassPhrase As String = "PASSPHRASE_PLACEHOLDER"
                     Dim SaltValue As String = "SALT_PLACEHOLDER"
                     Dim HashAlgorithm As String = "SHA1"
@@ -64,7 +61,7 @@ Partial Public Class FrmMain
                     Dim InitVector As String = "INIT_VECTOR_16CH" ' must be 16 bytes
                     Dim KeySize As Integer = 256
 
-                    Results = RijndaelSimple.Encrypt(strPassword, _
+                    Results = RijndaelSimple.Encrypt(strValue, _
                                                                                 PassPhrase, _
                                                                                 SaltValue, _
                                                                                 HashAlgorithm, _
@@ -119,11 +116,11 @@ Partial Public Class FrmMain
                 Dim dsTree As New DirectorySearcher(rootDE)
                 dsTree.Filter = ("(objectClass=OrganizationalUnit)")
                 dsTree.SearchScope = SearchScope.OneLevel
-                For Each SingleReault As SearchResult In dsTree.FindAll
+                For Each SingleResult As SearchResult In dsTree.FindAll
                     ' Drops the three-character RDN prefix. For example, "OU=Sales" has length 8,
                     ' and Mid from position 4 for 5 characters gives "Sales".
-                    Dim strName As String = Mid(SingleReault.GetDirectoryEntry.Name.ToString, 4, SingleReault.GetDirectoryEntry.Name.Length - 3)
-                    Dim node As TreeNode = myNode.Nodes.Add(SingleReault.GetDirectoryEntry.Path.ToString, strName, "OU", "OU")
+                    Dim strName As String = Mid(SingleResult.GetDirectoryEntry.Name.ToString, 4, SingleResult.GetDirectoryEntry.Name.Length - 3)
+                    Dim node As TreeNode = myNode.Nodes.Add(SingleResult.GetDirectoryEntry.Path.ToString, strName, "OU", "OU")
                     ' The placeholder child makes the expand glyph appear. BeforeExpand swaps it
                     ' for the real OUs and groups the first time the node opens.
                     node.Nodes.Add("Dummy")
@@ -175,12 +172,12 @@ Partial Public Class FrmMain
                                 blnDefault = False
                             End If
                             Dim objGUID As Guid = New Guid(word)
-                            Dim strGUID As Byte() = objGUID.ToByteArray()
+                            Dim arrGuid As Byte() = objGUID.ToByteArray()
                             ' objectGUID is a binary attribute, so the filter is built from the
                             ' GUID's bytes, not its text form. ToByteArray yields the same byte
                             ' order the directory stores.
-                            Dim strFilter As String = "objectGUID=" & ConvertToOctetString(strGUID, True, True)
-                            strGUID = Nothing
+                            Dim strFilter As String = "objectGUID=" & ConvertToOctetString(arrGuid, True, True)
+                            arrGuid = Nothing
 
                             ' Printer groups are looked up under RootNodeDomain, not the user's
                             ' own domain.
@@ -271,8 +268,8 @@ Partial Public Class FrmMain
                                 blnDefault = False
                             End If
                             Dim objGUID As Guid = New Guid(word)
-                            Dim strGUID As Byte() = objGUID.ToByteArray()
-                            Dim strFilter As String = "objectGUID=" & ConvertToOctetString(strGUID, True, True)
+                            Dim arrGuid As Byte() = objGUID.ToByteArray()
+                            Dim strFilter As String = "objectGUID=" & ConvertToOctetString(arrGuid, True, True)
 
                             Dim entry1 As DirectoryEntry = New DirectoryEntry("LDAP://" + strDomain)
                             Dim filter1 As String = "(&(objectClass=Group)(" & strFilter & "))"
@@ -326,8 +323,8 @@ Partial Public Class FrmMain
                 ' A location value that is not a GUID throws here. If errors are shown, the
                 ' message includes the raw value.
                 Dim objGUID1 As Guid = New Guid(strLocation)
-                Dim strGUID As Byte() = objGUID1.ToByteArray()
-                Dim strFilter As String = "objectGUID=" & ConvertToOctetString(strGUID, True, True)
+                Dim arrGuid As Byte() = objGUID1.ToByteArray()
+                Dim strFilter As String = "objectGUID=" & ConvertToOctetString(arrGuid, True, True)
 
                 If strLocationProperty <> "" Or strDomain.Length = 0 Then
                     Dim entryOU As DirectoryEntry = New DirectoryEntry("LDAP://" & strDomain)
@@ -507,7 +504,6 @@ Partial Public Class FrmMain
             searcher2.Dispose()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Getting Printers")
-        Finally
         End Try
     End Sub
 
@@ -517,9 +513,9 @@ Partial Public Class FrmMain
     ''' </summary>
     Private Sub TreeView1_BeforeExpand(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles TreeView1.BeforeExpand
         Try
-            Dim strDummyNode As TreeNode = e.Node
-            If strDummyNode.Nodes.Count = 1 And strDummyNode.Nodes(0).Text = "Dummy" Then
-                strDummyNode.Nodes(0).Remove()
+            Dim ExpandingNode As TreeNode = e.Node
+            If ExpandingNode.Nodes.Count = 1 And ExpandingNode.Nodes(0).Text = "Dummy" Then
+                ExpandingNode.Nodes(0).Remove()
                 populateOU(e.Node.Name)
                 populateGroups(e.Node.Name)
             End If
@@ -529,7 +525,7 @@ Partial Public Class FrmMain
 
     End Sub
 
-    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
+    Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
         Me.Close()
     End Sub
 
