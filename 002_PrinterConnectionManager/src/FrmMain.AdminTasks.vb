@@ -12,7 +12,7 @@ Partial Public Class FrmMain
         Dim blnOU As Boolean = False
         Dim strGuidString As String
         Dim de As DirectoryEntry
-        Dim strMagicValue As Object
+        Dim objRow As Object
         Dim guidvar As Guid
         Dim intResult As Integer
 
@@ -44,21 +44,21 @@ Partial Public Class FrmMain
                     de.Dispose()
                     ' The row layout comes from AdminSearch: 0 is the checkbox, 1 is the image
                     ' tagged "User" or "Computer", 2 is the short name and 3 is the full ADsPath.
-                    For Each strMagicValue In Me.DataGridView1.Rows
-                        If strMagicValue.Cells(0).Value = True Then
+                    For Each objRow In Me.DataGridView1.Rows
+                        If objRow.Cells(0).Value = True Then
                             ' Any row whose image tag is not "User" is sent as a computer, with
                             ' True as the third argument.
-                            If strMagicValue.cells(1).value.tag = "User" Then
-                                blnDone = PopulatePrinters.RemoveAttrib(strGuidString, strMagicValue.cells(2).value, False)
+                            If objRow.cells(1).value.tag = "User" Then
+                                blnDone = PopulatePrinters.RemoveAttrib(strGuidString, objRow.cells(2).value, False)
                             Else
-                                blnDone = PopulatePrinters.RemoveAttrib(strGuidString, strMagicValue.cells(2).value, True)
+                                blnDone = PopulatePrinters.RemoveAttrib(strGuidString, objRow.cells(2).value, True)
                             End If
                             ' A False result colours that row red and the loop goes on, but an
                             ' exception ends the loop for every remaining row.
                             If blnDone Then
-                                strMagicValue.Cells(2).Style.ForeColor = Color.Green
+                                objRow.Cells(2).Style.ForeColor = Color.Green
                             Else
-                                strMagicValue.Cells(2).Style.ForeColor = Color.Red
+                                objRow.Cells(2).Style.ForeColor = Color.Red
                             End If
                         End If
                     Next
@@ -79,7 +79,7 @@ Partial Public Class FrmMain
         Dim blnDone As Boolean = False
         Dim blnUserPrinter As Boolean = True
         Dim blnOU As Boolean = False
-        Dim strMagicValue As Object
+        Dim objRow As Object
         Dim intResult As Integer
 
         If Me.TreeView1.SelectedNode.SelectedImageKey = "OU" Then
@@ -100,13 +100,13 @@ Partial Public Class FrmMain
             Try
                 If intResult = DialogResult.OK Then
                     'Remove the Site Info...
-                    For Each strMagicValue In Me.DataGridView1.Rows
-                        If strMagicValue.Cells(0).Value = True Then
-                            blnDone = PopulatePrinters.ClearPCAttribute(strMagicValue.cells(2).value, True)
+                    For Each objRow In Me.DataGridView1.Rows
+                        If objRow.Cells(0).Value = True Then
+                            blnDone = PopulatePrinters.ClearPCAttribute(objRow.cells(2).value, True)
                             If blnDone Then
-                                strMagicValue.Cells(2).Style.ForeColor = Color.Green
+                                objRow.Cells(2).Style.ForeColor = Color.Green
                             Else
-                                strMagicValue.Cells(2).Style.ForeColor = Color.Red
+                                objRow.Cells(2).Style.ForeColor = Color.Red
                             End If
                         End If
                     Next
@@ -122,7 +122,7 @@ Partial Public Class FrmMain
 
 #Region "InventoryPrinters"
     'Click link to open internet links...
-    Private Sub RichTextBox1_LinkClicked1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkClickedEventArgs) Handles RichTextBox1.LinkClicked
+    Private Sub RichTextBox1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkClickedEventArgs) Handles RichTextBox1.LinkClicked
         ' The link text goes to the shell, so it opens in whatever program handles that kind of
         ' link.
         System.Diagnostics.Process.Start(e.LinkText)
@@ -178,7 +178,6 @@ Partial Public Class FrmMain
             ' Only the "Invalid Key" result is shown; any other result leaves txtResult as it was.
             If strLicenseResult = "Invalid Key" Then
                 txtResult.Text = strLicenseResult & " or Domain"
-            Else
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error Saving License info")
@@ -187,32 +186,15 @@ Partial Public Class FrmMain
     End Sub
     Private Function AdminSearch(ByRef strSearchDomain As String, ByVal strfilter As String, ByVal bLocation As Boolean) As Boolean
         ' Search the Admin Domain for Computers
-        Dim bmp As Bitmap = Me.ImageList1.Images("Computer")
+        Dim bmpComputer As Bitmap = Me.ImageList1.Images("Computer")
         ' The remove-printer handler reads this Tag through cells(1) to tell users from computers.
-        bmp.Tag = "Computer"
+        bmpComputer.Tag = "Computer"
         Dim dSearcher As DirectorySearcher
         Dim de As DirectoryEntry
         Dim srcResults As SearchResultCollection
         Dim srcResult As SearchResult
         Dim bmpUser As Bitmap = Me.ImageList1.Images("User")
         bmpUser.Tag = "User"
-        Dim strLocationAttribute As String
-        Dim strComputerADAttribute As String
-        Dim strComputerLocationAttribute As String
-        Dim strFilterAttribute As String
-        Dim strLocationFilter As String
-        Dim strSearchLocation As String
-
-        Try
-            strLocationAttribute = XML.Read_XML_Value(strXMLFile, "Settings/Client", "UserAttribute", "")
-            strComputerADAttribute = PGProperties.ComputerADAttribute
-            strComputerLocationAttribute = PGProperties.ComputerLocationAttribute
-            strFilterAttribute = ""
-            strLocationFilter = ""
-            strSearchLocation = ""
-        Catch ex As Exception
-            MessageBox.Show(ex.Message, "Error Searching Domains")
-        End Try
 
         Try 'Search Domain 1
             de = New System.DirectoryServices.DirectoryEntry("LDAP://" & strSearchDomain)
@@ -229,7 +211,7 @@ Partial Public Class FrmMain
                 ' listed as a user.
                 If srcResult.GetDirectoryEntry.SchemaClassName = "computer" Then
                     ' Substring(3) removes the "CN=" prefix, so "CN=PC042" becomes "PC042".
-                    Me.DataGridView1.Rows.Add(False, bmp, srcResult.GetDirectoryEntry.Name.Substring(3), srcResult.Path)
+                    Me.DataGridView1.Rows.Add(False, bmpComputer, srcResult.GetDirectoryEntry.Name.Substring(3), srcResult.Path)
                 Else
                     Me.DataGridView1.Rows.Add(False, bmpUser, srcResult.GetDirectoryEntry.Name.Substring(3), srcResult.Path)
                 End If

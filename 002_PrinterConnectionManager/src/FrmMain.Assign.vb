@@ -21,12 +21,12 @@ Partial Public Class FrmMain
         Dim lvi As ListViewItem
         Dim printerObj As DirectoryEntry
         Dim lvItem As ListViewItem
-        Dim strGroupName As String = GlobalVar.PGProperties.UserADAttribute
+        Dim strAttribute As String = GlobalVar.PGProperties.UserADAttribute
         Dim dn As String = ""
         Dim StrUserName As String = ""
         Dim domain As String = ""
         Dim UserPrinter As String = ""
-        Dim ObjGroup As DirectoryEntry
+        Dim ObjAccount As DirectoryEntry
         Dim strPrinterList As String
         Dim arr() As String
         Dim arr2() As String
@@ -39,7 +39,7 @@ Partial Public Class FrmMain
         End If
 
         ' An empty attribute name in the settings leaves this button doing nothing.
-        If strGroupName.Length > 0 Then
+        If strAttribute.Length > 0 Then
             ' The cursor is set before the checks, so every early exit below has to reset it.
             Me.Cursor = Cursors.WaitCursor
 
@@ -86,7 +86,6 @@ Partial Public Class FrmMain
                     End If
                 Next
                 domain = PopulatePrinters.GetUserDomain(Me.txtSearchName.Text)
-                StrUserName = Me.txtSearchName.Text
                 StrUserName = PopulatePrinters.GetUserName(Me.txtSearchName.Text)
                 ' A resolved user name shorter than two characters aborts without writing
                 ' anything.
@@ -110,36 +109,36 @@ Partial Public Class FrmMain
             End Try
 
             Try
-                ObjGroup = New DirectoryEntry("LDAP://" & domain)
-                Dim adSearch As New DirectorySearcher(ObjGroup)
+                ObjAccount = New DirectoryEntry("LDAP://" & domain)
+                Dim adSearch As New DirectorySearcher(ObjAccount)
                 adSearch.Filter = "(&(objectCategory=User)(SAMAccountName=" & EscapeLdapFilterValue(StrUserName) & "))"
                 adSearch.SearchScope = DirectoryServices.SearchScope.Subtree
                 Dim userSearchResult As SearchResult = adSearch.FindOne()
-                ObjGroup.Dispose()
+                ObjAccount.Dispose()
                 ' On TabPage2 the bind always uses ClientAccount with GlobalVar.PasswordText.
-                ' Otherwise UserAttributeAccessAcount picks the credentials, and any value other
+                ' Otherwise UserAttributeAccessAccount picks the credentials, and any value other
                 ' than CurrentUser uses ClientAccount with ClientPassword.
                 If TabControl1.SelectedTab Is TabPage2 Then
-                    ObjGroup = New DirectoryEntry(userSearchResult.Path, GlobalVar.PGProperties.ClientAccount, GlobalVar.PasswordText)
+                    ObjAccount = New DirectoryEntry(userSearchResult.Path, GlobalVar.PGProperties.ClientAccount, GlobalVar.PasswordText)
                 Else
-                    Select Case GlobalVar.UserAttributeAccessAcount
+                    Select Case GlobalVar.UserAttributeAccessAccount
                         Case GlobalVar.AccountAccess.CurrentUser
-                            ObjGroup = New DirectoryEntry(userSearchResult.Path)
+                            ObjAccount = New DirectoryEntry(userSearchResult.Path)
                         Case GlobalVar.AccountAccess.ClientAccount
-                            ObjGroup = New DirectoryEntry(userSearchResult.Path, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
+                            ObjAccount = New DirectoryEntry(userSearchResult.Path, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
                         Case Else
-                            ObjGroup = New DirectoryEntry(userSearchResult.Path, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
+                            ObjAccount = New DirectoryEntry(userSearchResult.Path, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
                     End Select
                 End If
 
-                If Not IsNothing(ObjGroup.Properties(strGroupName).Value) Then
+                If Not IsNothing(ObjAccount.Properties(strAttribute).Value) Then
 
                     'Check for Clean up Duties
                     strPrinterList = ""
                     ' The attribute holds printer GUIDs joined by "|". Entries that do not parse
                     ' as a GUID are dropped when the list is rebuilt. Example: "g1|junk|g2" plus a
                     ' new g3 is written back as "g1|g2|g3".
-                    arr2 = Strings.Split(ObjGroup.Properties(strGroupName).Value, "|")
+                    arr2 = Strings.Split(ObjAccount.Properties(strAttribute).Value, "|")
                     For Each t In arr2
                         ' checkguid is reused here only as the TryParse target. EncodedGuid
                         ' already holds the new printer's GUID as text, so overwriting checkguid
@@ -157,8 +156,8 @@ Partial Public Class FrmMain
                 End If
                 ' The list item is only added after CommitChanges returns. A failed write goes to
                 ' the Catch, and the list is not changed.
-                ObjGroup.Properties(strGroupName).Value = UserPrinter
-                ObjGroup.CommitChanges()
+                ObjAccount.Properties(strAttribute).Value = UserPrinter
+                ObjAccount.CommitChanges()
 
                 ' Sub-item 1 holds the GUID. btnDefault reads it from SubItems(1) to set the
                 ' default.
@@ -180,7 +179,7 @@ Partial Public Class FrmMain
                     HelpDPrinters.Items.Add(lvi)
                 End If
                 arr = Nothing
-                ObjGroup.Dispose()
+                ObjAccount.Dispose()
                 adSearch.Dispose()
                 Me.Cursor = Cursors.Default
             Catch ex As Exception
@@ -193,17 +192,16 @@ Partial Public Class FrmMain
         Dim EncodedGuid As String = ""
         Dim lvi As ListViewItem
         Dim lvItem As ListViewItem
-        Dim strGroupName As String = GlobalVar.PGProperties.ComputerADAttribute
+        Dim strAttribute As String = GlobalVar.PGProperties.ComputerADAttribute
         Dim dn As String = ""
         Dim compname As String = ""
-        Dim EncodeGuidList As String = ""
         Dim computerPrinter As String = ""
 
         If TreeView1.SelectedNode.SelectedImageKey = "OU" _
           Or TreeView1.SelectedNode.SelectedImageKey = "World" Then
             Exit Sub
         End If
-        If strGroupName.Length > 0 Then
+        If strAttribute.Length > 0 Then
             Try
                 If Not TabControl1.SelectedTab Is TabPage2 Then
                     'Check if Printer is already connected
@@ -245,7 +243,6 @@ Partial Public Class FrmMain
                 Dim checkguid As Guid = objPrinter.Guid
                 EncodedGuid = checkguid.ToString
                 objPrinter.Dispose()
-                EncodeGuidList = EncodedGuid
             Catch ex As Exception
                 Me.Cursor = Cursors.Default
                 MessageBox.Show(ex.Message, "Erro Getting Group GUID")
@@ -254,8 +251,8 @@ Partial Public Class FrmMain
 
             Try
                 Dim domain As String = PopulatePrinters.GetComputerDomain()
-                Dim ObjGroup As New DirectoryEntry("LDAP://" & domain)
-                Dim adSearch As New DirectorySearcher(ObjGroup)
+                Dim ObjAccount As New DirectoryEntry("LDAP://" & domain)
+                Dim adSearch As New DirectorySearcher(ObjAccount)
                 ' The account name is escaped before "$" is appended, so the "$" stays literal.
                 ' Example: "PC01" is searched as "PC01$".
                 adSearch.Filter = "(&(objectCategory=Computer)(SAMAccountName=" & EscapeLdapFilterValue(compname) & "$))"
@@ -265,14 +262,14 @@ Partial Public Class FrmMain
                 If Not IsNothing(compResult) Then
                     ' The computer object is always bound with ClientAccount and
                     ' GlobalVar.PasswordText, whichever tab is active.
-                    ObjGroup.Dispose()
-                    ObjGroup = New DirectoryEntry(compResult.Path, GlobalVar.PGProperties.ClientAccount, GlobalVar.PasswordText)
-                    If Not IsNothing(ObjGroup.Properties(strGroupName).Value) Then
+                    ObjAccount.Dispose()
+                    ObjAccount = New DirectoryEntry(compResult.Path, GlobalVar.PGProperties.ClientAccount, GlobalVar.PasswordText)
+                    If Not IsNothing(ObjAccount.Properties(strAttribute).Value) Then
                         'Check for Clean up Duties
                         Dim strPrinterList As String = ""
                         Dim arr2() As String
                         Dim checkguid As Guid
-                        arr2 = Strings.Split(ObjGroup.Properties(strGroupName).Value, "|")
+                        arr2 = Strings.Split(ObjAccount.Properties(strAttribute).Value, "|")
                         For Each t In arr2
                             If Guid.TryParse(t, checkguid) Then
                                 strPrinterList &= t & "|"
@@ -284,15 +281,15 @@ Partial Public Class FrmMain
                     Else
                         computerPrinter = EncodedGuid
                     End If
-                    ObjGroup.Properties(strGroupName).Value = computerPrinter
-                    ObjGroup.CommitChanges()
+                    ObjAccount.Properties(strAttribute).Value = computerPrinter
+                    ObjAccount.CommitChanges()
                 Else
                     ' Nothing was written, so the printer is not listed either.
                     Me.Cursor = Cursors.Default
                     Exit Sub
                 End If
 
-                Dim arr() As String = {TreeView1.SelectedNode.Text, EncodeGuidList}
+                Dim arr() As String = {TreeView1.SelectedNode.Text, EncodedGuid}
                 lvi = New ListViewItem(arr)
                 lvi.Name = TreeView1.SelectedNode.Name
                 If TreeView1.SelectedNode.SelectedImageKey = GlobalVar.strPrinter Then lvi.ImageKey = GlobalVar.strPrinter
@@ -306,7 +303,7 @@ Partial Public Class FrmMain
                     HelpDPrinters.Items.Add(lvi)
                 End If
                 arr = Nothing
-                ObjGroup.Dispose()
+                ObjAccount.Dispose()
                 adSearch.Dispose()
                 Me.Cursor = Cursors.Default
             Catch ex As Exception
@@ -375,10 +372,10 @@ Partial Public Class FrmMain
     Private Sub btnDefault_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDefault.Click
         Dim strImageKey As String
         Dim selectedPrinter As ListViewItem
-        Dim regDefault As String
+        Dim strNewImageKey As String
         Dim UnSelectPrinter As ListViewItem
         Dim iSelect As Boolean = False
-        regDefault = ""
+        strNewImageKey = ""
 
         Try
             Me.Cursor = Cursors.WaitCursor
@@ -395,13 +392,13 @@ Partial Public Class FrmMain
                 ' The default flag is toggled and the disabled state kept. Choosing an item that
                 ' is already default clears its default.
                 If strImageKey = GlobalVar.strPrinter Then
-                    regDefault = GlobalVar.strDefaultPrinter
+                    strNewImageKey = GlobalVar.strDefaultPrinter
                 ElseIf strImageKey = GlobalVar.strDefaultPrinter Then
-                    regDefault = GlobalVar.strPrinter
+                    strNewImageKey = GlobalVar.strPrinter
                 ElseIf strImageKey = GlobalVar.strDisabledDefaultPrinter Then
-                    regDefault = GlobalVar.strDisablePrinter
+                    strNewImageKey = GlobalVar.strDisablePrinter
                 ElseIf strImageKey = GlobalVar.strDisablePrinter Then
-                    regDefault = GlobalVar.strDisabledDefaultPrinter
+                    strNewImageKey = GlobalVar.strDisabledDefaultPrinter
                 End If
 
                 ' The second argument is False for the computer list and True for the user list.
@@ -418,20 +415,20 @@ Partial Public Class FrmMain
                     Next
                     ' The loop above also clears the default key on this item, so the new key must
                     ' be set after the loop, not before.
-                    selectedPrinter.ImageKey = regDefault
+                    selectedPrinter.ImageKey = strNewImageKey
                 End If
             End If
             If lbUserPrinters.CheckedItems.Count = 1 Then
                 selectedPrinter = lbUserPrinters.CheckedItems(0)
                 strImageKey = selectedPrinter.ImageKey
                 If strImageKey = GlobalVar.strPrinter Then
-                    regDefault = GlobalVar.strDefaultPrinter
+                    strNewImageKey = GlobalVar.strDefaultPrinter
                 ElseIf strImageKey = GlobalVar.strDefaultPrinter Then
-                    regDefault = GlobalVar.strPrinter
+                    strNewImageKey = GlobalVar.strPrinter
                 ElseIf strImageKey = GlobalVar.strDisabledDefaultPrinter Then
-                    regDefault = GlobalVar.strDisablePrinter
+                    strNewImageKey = GlobalVar.strDisablePrinter
                 ElseIf strImageKey = GlobalVar.strDisablePrinter Then
-                    regDefault = GlobalVar.strDisabledDefaultPrinter
+                    strNewImageKey = GlobalVar.strDisabledDefaultPrinter
                 End If
 
                 iSelect = PopulatePrinters.SetDefault(selectedPrinter.SubItems.Item(1).Text, True)
@@ -445,7 +442,7 @@ Partial Public Class FrmMain
                             UnSelectPrinter.ImageKey = GlobalVar.strPrinter
                         End If
                     Next
-                    selectedPrinter.ImageKey = regDefault
+                    selectedPrinter.ImageKey = strNewImageKey
                     StatusLabel.Text = "Ready."
                 End If
             End If

@@ -350,7 +350,6 @@ Partial Public Class FrmMain
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim strFoundFilter As String = ""
-        Dim strAD As String
         Dim strUserProp As String
         Dim strComputerLocAttrib As String
         Dim strComputerProp As String
@@ -365,9 +364,9 @@ Partial Public Class FrmMain
         Dim strUserDomain As String = ""
         Dim col As New System.Collections.Specialized.StringCollection
         Dim objUser As Bitmap
-        Dim objGroup As Bitmap
-        objGroup = ImageList1.Images.Item("Computer")
-        objGroup.Tag = "Computer"
+        Dim objComputer As Bitmap
+        objComputer = ImageList1.Images.Item("Computer")
+        objComputer.Tag = "Computer"
         objUser = ImageList1.Images.Item("User")
         objUser.Tag = "User"
         DataGridView1.Rows.Clear()
@@ -419,23 +418,20 @@ Partial Public Class FrmMain
                     If addSearchDomain Then
                         StatusLabel.Text = "Searching For Users with printer: " & TreeView1.SelectedNode.Text & " in " & strUserDomain & " Domain..."
                         Me.Refresh()
-                        strAD = "(&(objectCategory=person)(objectClass=user)" & "(" & strUserProp & "=*" & strParam & "*))"
-                        strFoundFilter = strAD
+                        strFoundFilter = "(&(objectCategory=person)(objectClass=user)" & "(" & strUserProp & "=*" & strParam & "*))"
                     End If
                 Case "Computers"
                     strUserDomain = GetComputerDomain()
                     If addSearchDomain Then
                         StatusLabel.Text = "Searching For Computers with printer: " & TreeView1.SelectedNode.Text
-                        strAD = "(&(objectCategory=computer)(" & strComputerProp & "=*" & strParam & "*))"
-                        strFoundFilter = strAD
+                        strFoundFilter = "(&(objectCategory=computer)(" & strComputerProp & "=*" & strParam & "*))"
                     End If
                     ' In a Computers search addSearchDomain and bLoc are never both True, so only
                     ' one of these filters is built. Users and Both build a filter only for
                     ' printer nodes.
                     If bLoc Then
                         StatusLabel.Text = "Searching For Computers at location: " & TreeView1.SelectedNode.Text
-                        strAD = "(&(objectCategory=computer)(" & strComputerLocAttrib & "=*" & strLocationCode & "*))"
-                        strFoundFilter = strAD
+                        strFoundFilter = "(&(objectCategory=computer)(" & strComputerLocAttrib & "=*" & strLocationCode & "*))"
                     End If
                     Me.Refresh()
                 Case "Both"
@@ -444,9 +440,8 @@ Partial Public Class FrmMain
                     strUserDomain = Environment.UserDomainName
                     If addSearchDomain Then
                         StatusLabel.Text = "Search For Computers and Users with printer: " & TreeView1.SelectedNode.Text
-                        strAD = "(|" & "(&(objectCategory=computer)(" & strComputerProp & "=*" & strParam & "*))" & _
+                        strFoundFilter = "(|" & "(&(objectCategory=computer)(" & strComputerProp & "=*" & strParam & "*))" & _
                         "(&(objectCategory=person)(objectClass=user)" & "(" & strUserProp & "=*" & strParam & "*)))"
-                        strFoundFilter = strAD
                     End If
             End Select
         Catch ex As Exception

@@ -16,11 +16,6 @@ Partial Public Class FrmMain
                     ' Right-clicking does not select a TreeView node by itself, so it is selected
                     ' here. The menu handlers all act on SelectedNode.
                     TreeView1.SelectedNode = targetNode
-                    Dim NodeSelected As TreeNode
-                    NodeSelected = TreeView1.SelectedNode
-                    TreeView1.SelectedNode = NodeSelected
-                    NodeSelected = Nothing
-                    TreeView1.SelectedNode = targetNode
 
                     ' Admins get ContextMenuStrip2 with every action. Other users get
                     ' ContextMenuStrip1, whose items appear only when the matching bAssignUser,
@@ -382,7 +377,7 @@ Partial Public Class FrmMain
     End Sub
 
     Private Sub SetLocation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SetLocation.Click
-        Dim strComputerName As String = ""
+        Dim strLocationGuid As String = ""
         Dim strLocationAttribute As String = PGProperties.ComputerLocationAttribute
         Dim strSearchName As String = ""
         ' An empty attribute name turns this feature off, and the handler then does nothing.
@@ -400,10 +395,10 @@ Partial Public Class FrmMain
             Try
                 Dim entry As New DirectoryEntry(TreeView1.SelectedNode.Name)
 
-                ' strComputerName receives the GUID of the selected location object, not its path.
-                ' The location attribute therefore keeps pointing at the same object if the
+                ' The location attribute receives the GUID of the selected location object, not its
+                ' path, and therefore keeps pointing at the same object if the
                 ' location is renamed or moved.
-                strComputerName = entry.Guid.ToString
+                strLocationGuid = entry.Guid.ToString
 
                 entry.Dispose()
             Catch ex As Exception
@@ -433,7 +428,7 @@ Partial Public Class FrmMain
                     ' account with the configured client account.
                     rootEntry.Dispose()
                     rootEntry = New DirectoryEntry(sr.Path, PGProperties.ClientAccount, PasswordText)
-                    rootEntry.Properties(strLocationAttribute).Value = strComputerName
+                    rootEntry.Properties(strLocationAttribute).Value = strLocationGuid
                     rootEntry.CommitChanges()
                 End If
                 rootEntry.Dispose()

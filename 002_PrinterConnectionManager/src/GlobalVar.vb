@@ -25,7 +25,7 @@ Module GlobalVar
     Public RootNodeName As String = PGProperties.RootNodeDisplayName
     Public RootNodeDomain As String = ""
     Public PasswordText As String = ""
-    Public UserAttributeAccessAcount As AccountAccess = AccountAccess.UseClientAccount
+    Public UserAttributeAccessAccount As AccountAccess = AccountAccess.UseClientAccount
 
     'Image keys of ImageList1, and the heading of the default mark
     Public Const strPrinter As String = "Printer"

@@ -5,8 +5,7 @@ Imports System.Xml
 Public Class frmAddPrinter
 
     Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
-        Dim GroupNameFormat As String = GlobalVar.strPrinter
-        GroupNameFormat = XML.Read_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "GroupNameFormat", "%Server%-%Share%-%xxx%")
+        Dim GroupNameFormat As String = XML.Read_XML_Value(GlobalVar.strXMLFile, "Settings/Admin", "GroupNameFormat", "%Server%-%Share%-%xxx%")
         Dim AddGroup As String
         Dim AddGroup1 As String
         Dim GenRand As System.Random = New Random
@@ -31,8 +30,8 @@ Public Class frmAddPrinter
             ' Only OU or World nodes take a new group; any other selection creates nothing.
             If FrmMain.TreeView1.SelectedNode.SelectedImageKey = "OU" Or FrmMain.TreeView1.SelectedNode.SelectedImageKey = "World" Then
                 FrmMain.TreeView1.SelectedNode.Expand()
-                Dim objdirGPO As New DirectoryEntry(FrmMain.TreeView1.SelectedNode.Name, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
-                Dim objdirChild As DirectoryEntry = objdirGPO.Children.Add("cn=" & GroupNameFormat, "group")
+                Dim objdirParent As New DirectoryEntry(FrmMain.TreeView1.SelectedNode.Name, GlobalVar.PGProperties.ClientAccount, GlobalVar.PGProperties.ClientPassword)
+                Dim objdirChild As DirectoryEntry = objdirParent.Children.Add("cn=" & GroupNameFormat, "group")
                 ' Every key:value pair ends with Delimiter, the last included; a new printer is
                 ' never the default.
                 objdirChild.Properties(GlobalVar.GroupProperty).Value = "Description:" & txtDescription.Text & GlobalVar.Delimiter & GlobalVar.PrintServer & ":" & txtServer.Text & GlobalVar.Delimiter & GlobalVar.PrintShare & ":" & txtShare.Text & GlobalVar.Delimiter & GlobalVar.AutoConnect & ":" & chkReconnect.Checked & GlobalVar.Delimiter & GlobalVar.strDefaultPrinter & ":False" & GlobalVar.Delimiter & GlobalVar.DisabledPrinter & ":" & chkDisabled.Checked & GlobalVar.Delimiter

@@ -19,8 +19,8 @@ Public Class frmPrinterDetails
 
             ' The default-printer mark is read before the value is rewritten, because this dialog
             ' has no control for it and the rewrite must carry it over.
-            Dim GroupName As String = oEntry.Properties(GroupProperty).Value & ""
-            If GetValue(GroupName, strDefaultPrinter) = "True" Then
+            Dim strSettings As String = oEntry.Properties(GroupProperty).Value & ""
+            If GetValue(strSettings, strDefaultPrinter) = "True" Then
                 sDefaultPrinter = "True"
             Else
                 sDefaultPrinter = "False"
@@ -92,19 +92,19 @@ Public Class frmPrinterDetails
         Try
             ' Without the property, the fields keep their empty text and unchecked boxes.
             If oEntry.Properties.Contains(GroupProperty) = True Then
-                Dim propName As String = oEntry.Properties(GroupProperty)(0).ToString
-                txtDescription.Text = GetValue(propName, Description)
-                txtPrintServer.Text = GetValue(propName, PrintServer)
-                txtShare.Text = GetValue(propName, PrintShare)
+                Dim strSettings As String = oEntry.Properties(GroupProperty)(0).ToString
+                txtDescription.Text = GetValue(strSettings, Description)
+                txtPrintServer.Text = GetValue(strSettings, PrintServer)
+                txtShare.Text = GetValue(strSettings, PrintShare)
 
                 ' Only the exact string "True" checks a box.
-                If GetValue(propName, AutoConnect) = "True" Then
+                If GetValue(strSettings, AutoConnect) = "True" Then
                     chkReconnect.Checked = True
                 Else
                     chkReconnect.Checked = False
                 End If
 
-                If GetValue(propName, DisabledPrinter) = "True" Then
+                If GetValue(strSettings, DisabledPrinter) = "True" Then
                     chkDisabled.Checked = True
                 Else
                     chkDisabled.Checked = False
