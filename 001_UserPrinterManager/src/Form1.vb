@@ -185,7 +185,6 @@ Public Class Form1
         If Not DoNotRemove.EndsWith(";") Then DoNotRemove = DoNotRemove & ";"
         RootNode = RootNode.Replace("LDAP://", "")
 
-        Dim Description As String
         Try
             ' Domain was made non-empty above, so in practice this runs only when
             ' ComputerAttribute is set.
@@ -215,14 +214,12 @@ Public Class Form1
                         ' The attribute holds group GUIDs separated by "|". Each must parse as a
                         ' Guid, or New Guid throws.
                         For Each strGuid As String In arrSplit
-                            Dim PrinterExists As Boolean = False
                             Dim objectGUID As New Guid(strGuid)
                             Dim guidByteArray As Byte() = objectGUID.ToByteArray()
 
                             ' objectGUID is stored as binary, so the filter needs the GUID's bytes
                             ' rather than its text. ToByteArray gives them in the stored order.
                             Dim objectGUIDOctet As String = "objectGUID=" & ConvertToOctetString(guidByteArray, True, True)
-                            Dim deComputerByGUID As New DirectoryEntry("LDAP://" & RootNode)
                             Dim strComputerByGUIDFilter As String = "(&(objectClass=Group)(" & objectGUIDOctet & "))"
                             Dim srComputerByGUID As New DirectorySearcher(deComputer, strComputerByGUIDFilter)
 
@@ -234,7 +231,6 @@ Public Class Form1
                                 ' The group's GroupProperty text holds "Key:value" entries
                                 ' separated by GroupDelimiter. Only its first value is read.
                                 Dim PrinterInfo As String = scComputerByGUID.Properties(GroupProperty)(0).ToString
-                                Description = GetValue(PrinterInfo, "Description:", GroupDelimiter)
                                 Dim strPrintServer As String = GetValue(PrinterInfo, "PrintServer:", GroupDelimiter)
                                 Dim strShare As String = GetValue(PrinterInfo, "Share:", GroupDelimiter)
                                 Dim Disabled As String = GetValue(PrinterInfo, "Disabled:", GroupDelimiter)
@@ -430,7 +426,6 @@ Public Class Form1
                 Dim deUser As New DirectoryEntry("LDAP://" & Domain)
                 Dim strUserFilter As String = "(SAMAccountName=" & Environment.UserName & ")"
                 Dim srUser As New DirectorySearcher(deUser, strUserFilter)
-                Dim AddPrinter As Boolean = False
                 srUser.PropertiesToLoad.Add(UserAttribute)
                 Dim scUser As SearchResult = srUser.FindOne
                 If Not IsNothing(scUser) Then
@@ -446,7 +441,6 @@ Public Class Form1
 
                             Dim objectGUIDOctet As String = "objectGUID=" & ConvertToOctetString(guidByteArray, True, True)
                             Erase guidByteArray
-                            Dim deUserByGUID As New DirectoryEntry("LDAP://" & RootNode)
                             Dim strUserByGUIDFilter As String = "(&(objectClass=Group)(" & objectGUIDOctet & "))"
                             Dim srUserByGUID As New DirectorySearcher(deUser, strUserByGUIDFilter)
 
@@ -454,7 +448,6 @@ Public Class Form1
                             Dim scUserByGUID As SearchResult = srUserByGUID.FindOne
                             If Not IsNothing(scUserByGUID) Then
                                 Dim PrinterInfo As String = scUserByGUID.Properties(GroupProperty)(0).ToString
-                                Dim strPrintDescription As String = GetValue(PrinterInfo, "Description:", GroupDelimiter)
                                 Dim strPrintServer As String = GetValue(PrinterInfo, "PrintServer:", GroupDelimiter)
                                 Dim strShare As String = GetValue(PrinterInfo, "Share:", GroupDelimiter)
                                 Dim strDisabled As String = GetValue(PrinterInfo, "Disabled:", GroupDelimiter)
@@ -515,7 +508,6 @@ Public Class Form1
 
             If DoNotRemovePrinters = "False" Then
                 Try
-                    Dim ps2 As New PrinterSettings()
                     ToolStripStatusLabel1.Text = "Removing Network Printers..."
                     Me.Refresh()
                     For Each strPrinter As String In PrinterSettings.InstalledPrinters
@@ -580,7 +572,6 @@ Public Class Form1
                     ' HostingPrintServer.Name. Both comparisons below are case-sensitive.
                     Dim _printQueueFilters() As EnumeratedPrintQueueTypes = {EnumeratedPrintQueueTypes.Connections, EnumeratedPrintQueueTypes.Shared}
                     For Each pq As PrintQueue In ps.GetPrintQueues(_printQueueFilters)
-                        Dim connectedPrinterString As String = pq.Name & ":" & pq.ShareName & pq.HostingPrintServer.Name
 
                         ' The check runs after each flagged printer connects and looks for the
                         ' last recorded default. That is not necessarily the printer just
@@ -648,7 +639,6 @@ Public Class Form1
                 Try
                     Dim _printQueueFilters() As EnumeratedPrintQueueTypes = {EnumeratedPrintQueueTypes.Connections, EnumeratedPrintQueueTypes.Shared}
                     For Each pq As PrintQueue In ps.GetPrintQueues(_printQueueFilters)
-                        Dim connectedPrinterString As String = pq.Name & ":" & pq.ShareName & pq.HostingPrintServer.Name
 
                         If pq.ShareName = strDefaultShare And pq.HostingPrintServer.Name = strDefaultServer Then
                             If License = True Then

@@ -174,11 +174,9 @@ Module Modules
         Try
             objEventLog.Source = "Printer Connection Manager"
 
-            Dim myEvent As EventLogEntryType = EvntType
-
             ' If the source cannot be registered or written, this returns False instead of
             ' throwing.
-            objEventLog.WriteEntry(Entry, myEvent)
+            objEventLog.WriteEntry(Entry, EvntType)
             Return True
 
         Catch objException As Exception
