@@ -227,9 +227,9 @@ Partial Public Class FrmMain
                 For Each sr In ds.FindAll
 
                     Dim strOU As String
-                    strOU = (Mid(sr.GetDirectoryEntry().Name.ToString(), 4, (sr.GetDirectoryEntry().Name.Length - 3)))
+                    strOU = Mid(sr.GetDirectoryEntry().Name, 4, sr.GetDirectoryEntry().Name.Length - 3)
 
-                    ChildNode = treenode.Nodes.Add(sr.GetDirectoryEntry().Path.ToString(), strOU, "OU", "OU")
+                    ChildNode = treenode.Nodes.Add(sr.GetDirectoryEntry().Path, strOU, "OU", "OU")
 
 
                     ChildNode.Nodes.Add("Dummy")

@@ -119,8 +119,8 @@ Partial Public Class FrmMain
                 For Each SingleResult As SearchResult In dsTree.FindAll
                     ' Drops the three-character RDN prefix. For example, "OU=Sales" has length 8,
                     ' and Mid from position 4 for 5 characters gives "Sales".
-                    Dim strName As String = Mid(SingleResult.GetDirectoryEntry.Name.ToString, 4, SingleResult.GetDirectoryEntry.Name.Length - 3)
-                    Dim node As TreeNode = myNode.Nodes.Add(SingleResult.GetDirectoryEntry.Path.ToString, strName, "OU", "OU")
+                    Dim strName As String = Mid(SingleResult.GetDirectoryEntry.Name, 4, SingleResult.GetDirectoryEntry.Name.Length - 3)
+                    Dim node As TreeNode = myNode.Nodes.Add(SingleResult.GetDirectoryEntry.Path, strName, "OU", "OU")
                     ' The placeholder child makes the expand glyph appear. BeforeExpand swaps it
                     ' for the real OUs and groups the first time the node opens.
                     node.Nodes.Add("Dummy")
