@@ -15,7 +15,7 @@ Module Program
         'The programs find Settings.xml relative to "/", their working directory
         Environment.CurrentDirectory = "/"
         Dim doc As New System.Xml.XmlDocument
-        doc.Load(Path.Combine(Folder, "..", "..", "..", "..", If(directory, "stubs/ad", "002_PrinterConnectionManager/src"), "Settings.xml"))
+        doc.Load(Path.Combine(Folder, "..", "..", "..", "..", If(directory, "stubs/ad", "PrinterConnectionManager/src"), "Settings.xml"))
         For i As Integer = 0 To values.Length - 1 Step 2
             doc.SelectSingleNode(values(i)).InnerText = values(i + 1)
         Next
